@@ -195,4 +195,22 @@ Module myVars
     Public pubLogLevel As Integer = 0
     Public pubMaxLogfiles As Integer = 5
 
+    ''' <summary>
+    ''' Levels passed to writetoFile, which prints 0, 1 and 2 as TRC, WRN and ERR.
+    ''' </summary>
+    Public Enum TraceLevel
+        Debug = 0
+        Warning = 1
+        Exception = 2
+    End Enum
+
+    ''' <summary>
+    ''' Values of the log level combo in frmEditConf, saved as LogLevel in Config.xml.
+    ''' </summary>
+    Public Enum LOGLEVEL
+        TRC = 0
+        WRN = 1
+        ERR = 2
+    End Enum
+
 End Module
