@@ -15,10 +15,10 @@ Public Class frmMain
     Private Function _getIImageFromResource(ByVal resource As String) As Microsoft.Drawing.IImage
         Dim ret As Microsoft.Drawing.IImage = Nothing
 
-        ' Resource names take the form "Wlan_Profiles.<name>.png". A missing resource leaves ms as
-        ' Nothing, and GetBuffer then throws. The CType fails if the manifest stream is not a
-        ' MemoryStream.
-        Using ms As MemoryStream = CType(Assembly.GetExecutingAssembly().GetManifestResourceStream("Wlan_Profiles." & resource & ".png"), MemoryStream)
+        ' Resource names take the form "Wlan_Profiles.<name>.png". A missing resource makes
+        ' CopyTo throw. The manifest stream is copied, as it need not be a MemoryStream.
+        Using ms As New MemoryStream
+            Assembly.GetExecutingAssembly().GetManifestResourceStream("Wlan_Profiles." & resource & ".png").CopyTo(ms)
             Microsoft.Drawing.ImagingFactory.GetImaging().CreateImageFromBuffer(ms.GetBuffer(), Convert.ToUInt32(ms.Length), Microsoft.Drawing.BufferDisposalFlag.None, ret)
         End Using
 

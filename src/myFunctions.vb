@@ -686,8 +686,8 @@ Module myFunctions
                 deleteTempFile()
                 'write to file
                 FileStream = New FileStream(pubTempPath & specFile, FileMode.CreateNew)
-                sw = New StreamWriter(FileStream, System.Text.Encoding.Default)
-                sw.Write(sr.ReadToEnd)
+                sw = New StreamWriter(FileStream)
+                _stream.CopyTo(FileStream)
             End If
 
             'set run-command
@@ -1314,7 +1314,7 @@ Module myFunctions
     ''' Folder of the executing assembly without a trailing backslash, so callers add "\".
     ''' </summary>
     Function getApplicationPath() As String
-        Return Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        Return Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase).LocalPath)
     End Function
 
     Function checkRegistry() As Boolean
