@@ -83,15 +83,15 @@ Module myFunctions
 
             pubRegKey.SetValue("isActive", "1", RegistryValueKind.DWord)
 
-            ' EnableDhcp 0 means static addresses. Any other value leaves ip, subnet and gateway
+            ' EnableDHCP 0 means static addresses. Any other value leaves ip, subnet and gateway
             ' as "" and both DNS entries empty.
-            isDhcp = pubRegKey.GetValue("EnableDhcp")
+            isDhcp = pubRegKey.GetValue("EnableDHCP")
 
             If isDhcp = 0 Then
                 ' "DHCP" is a display placeholder stored in profiles. It reaches the adapter as an
                 ' empty string.
                 ip = IIf(pubRegKey.GetValue("IP") = "DHCP", "", pubRegKey.GetValue("IP"))
-                subnet = IIf(pubRegKey.GetValue("SubnetMask") = "DHCP", "", pubRegKey.GetValue("SubnetMask"))
+                subnet = IIf(pubRegKey.GetValue("Subnetmask") = "DHCP", "", pubRegKey.GetValue("Subnetmask"))
                 gateway = IIf(pubRegKey.GetValue("DefaultGateway") = "DHCP", "", pubRegKey.GetValue("DefaultGateway"))
                 DNS(0) = IIf(pubRegKey.GetValue("DNS1") = "DHCP", "", pubRegKey.GetValue("DNS1"))
                 DNS(1) = IIf(pubRegKey.GetValue("DNS2") = "DHCP", "", pubRegKey.GetValue("DNS2"))
@@ -713,12 +713,13 @@ Module myFunctions
 
     ''' <summary>
     ''' With a name, returns the subkey whose Name value equals it; if several match, the last one
-    ''' wins. With an empty name, a free index is looked up only while myIndex is still empty.
+    ''' wins. With an empty name, a free index is looked up.
     ''' </summary>
     Function getRegkeyIndex(ByVal Profil As String) As String
 
         'get free regkey
         Try
+            myIndex = ""
             If Profil.Length > 0 Then
                 pubRegKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile", True)
                 SubKeyNames = pubRegKey.GetSubKeyNames()
@@ -727,7 +728,7 @@ Module myFunctions
                         myIndex = name
                     End If
                 Next
-            ElseIf myIndex.Length = 0 Then
+            Else
                 myIndex = getFreeIndex()
             End If
 
@@ -741,8 +742,7 @@ Module myFunctions
 
     ''' <summary>
     ''' Returns the last profile subkey without a Name value, or "1" when the profile root does not
-    ''' exist. myIndex is not cleared first, so an index held from an earlier call stays when no
-    ''' nameless subkey is found.
+    ''' exist. When no nameless subkey is found, a new one is created.
     ''' </summary>
     Function getFreeIndex() As String
 
@@ -753,6 +753,7 @@ Module myFunctions
 
             SubKeyNames = pubRegKey.GetSubKeyNames()
 
+            myIndex = ""
             For Each name In SubKeyNames
                 If pubRegKey.OpenSubKey(name).GetValue("Name") Is Nothing Then
                     myIndex = name
@@ -812,7 +813,8 @@ Module myFunctions
     ''' <summary>
     ''' Saves the adapter's current TcpIp settings as a profile named "CurrentSettings".
     ''' getRegValues with forInfo turns empty values into "DHCP", so an empty or "DHCP" IP marks the
-    ''' profile as DHCP. writeKey(False) skips the duplicate-name prompt.
+    ''' profile as DHCP. writeKey(False) skips the duplicate-name prompt; the save is counted in
+    ''' pubxmlCounter for the message of mnugetSettings_Click.
     ''' </summary>
     Function writetoProfil() As Boolean
         Dim myReturn As Boolean = False
@@ -830,6 +832,7 @@ Module myFunctions
             writeReg.isUpdate = False
             writeReg.isActive = "0"
             writeReg.writeKey(False)
+            pubxmlCounter += 1
             myReturn = True
             Return myReturn
         Catch ex As Exception
@@ -985,10 +988,12 @@ Module myFunctions
 
         ''' <summary>
         ''' isImport turns on the duplicate-name prompt and the pubxmlCounter count. isUpdate skips
-        ''' both the root check and the duplicate check.
+        ''' both the root check and the duplicate check. Afterwards pubDefErrFlg tells whether this
+        ''' write failed or was stopped.
         ''' </summary>
         Public Sub writeKey(Optional ByVal isImport As Boolean = False)
             Try
+                pubDefErrFlg = False
 
                 If Not isUpdate Then
                     If Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile", True) Is Nothing Then checkRegistry()
@@ -1047,6 +1052,7 @@ Module myFunctions
                 ' empty values
                 pubName = ""
                 pubIndex = ""
+                RegValue.myProfilIndex = ""
 
             Catch ex As Exception
                 writetoFile("writeKey (myFunctions)", ex.Message, 2)
