@@ -18,7 +18,9 @@ Namespace NETCFFolderDialog
 
         Public Sub OpenDialog()
             Using dlg As New FolderBrowserDialog
-                dlg.SelectedPath = Path.GetFullPath(DefaultFolder.Replace("\"c, Path.DirectorySeparatorChar))
+                ' The device's folders have no separator at their end.
+                Dim start As String = Path.GetFullPath(DefaultFolder.Replace("\"c, Path.DirectorySeparatorChar))
+                dlg.SelectedPath = If(start.Length > 1, start.TrimEnd(Path.DirectorySeparatorChar), start)
                 _folder = IIf(dlg.ShowDialog() = DialogResult.OK, dlg.SelectedPath, "")
             End Using
         End Sub

@@ -214,7 +214,7 @@ Namespace StedySoft.SenseSDK
 
         Private Const LabelHeight As Integer = 16
 
-        Private ReadOnly _box As New TextBox
+        Private ReadOnly _box As New ClickFocusTextBox
         Private _labelWidth As Integer = 25
         Private _layout As SenseTexboxLayoutStyle = SenseTexboxLayoutStyle.Over
 
@@ -241,6 +241,27 @@ Namespace StedySoft.SenseSDK
                 Return _box
             End Get
         End Property
+
+        ''' <summary>
+        ''' A TextBox that takes the focus once for a click, as on the device. Mono's TextBox takes it
+        ''' twice while it handles one mouse press, so a GotFocus handler that moves the focus away
+        ''' (frmEditConf's folder picker) would run a second time.
+        ''' </summary>
+        Private Class ClickFocusTextBox
+            Inherits TextBox
+
+            Private Const WM_LBUTTONDOWN As Integer = &H201
+
+            Protected Overrides Sub WndProc(ByRef m As Message)
+                If m.Msg = WM_LBUTTONDOWN AndAlso Not Focused Then
+                    Focus()
+                    ' A GotFocus handler sent the focus elsewhere: the press ends here.
+                    If Not Focused Then Exit Sub
+                End If
+                MyBase.WndProc(m)
+            End Sub
+
+        End Class
 
         Public Overrides Property Text() As String
             Get
