@@ -242,27 +242,6 @@ Namespace StedySoft.SenseSDK
             End Get
         End Property
 
-        ''' <summary>
-        ''' A TextBox that takes the focus once for a click, as on the device. Mono's TextBox takes it
-        ''' twice while it handles one mouse press, so a GotFocus handler that moves the focus away
-        ''' (frmEditConf's folder picker) would run a second time.
-        ''' </summary>
-        Private Class ClickFocusTextBox
-            Inherits TextBox
-
-            Private Const WM_LBUTTONDOWN As Integer = &H201
-
-            Protected Overrides Sub WndProc(ByRef m As Message)
-                If m.Msg = WM_LBUTTONDOWN AndAlso Not Focused Then
-                    Focus()
-                    ' A GotFocus handler sent the focus elsewhere: the press ends here.
-                    If Not Focused Then Exit Sub
-                End If
-                MyBase.WndProc(m)
-            End Sub
-
-        End Class
-
         Public Overrides Property Text() As String
             Get
                 Return _box.Text
@@ -362,6 +341,27 @@ Namespace StedySoft.SenseSDK
             SenseDrawing.DrawLine(e.Graphics, LabelText, Font, TextColor(), area, StringAlignment.Near)
             If ShowSeparator Then DrawSeparator(e.Graphics)
         End Sub
+
+        ''' <summary>
+        ''' A TextBox that takes the focus once for a click, as on the device. Mono's TextBox takes it
+        ''' twice while it handles one mouse press, so a GotFocus handler that moves the focus away
+        ''' (frmEditConf's folder picker) would run a second time.
+        ''' </summary>
+        Private Class ClickFocusTextBox
+            Inherits TextBox
+
+            Private Const WM_LBUTTONDOWN As Integer = &H201
+
+            Protected Overrides Sub WndProc(ByRef m As Message)
+                If m.Msg = WM_LBUTTONDOWN AndAlso Not Focused Then
+                    Focus()
+                    ' A GotFocus handler sent the focus elsewhere: the press ends here.
+                    If Not Focused Then Exit Sub
+                End If
+                MyBase.WndProc(m)
+            End Sub
+
+        End Class
 
     End Class
 
