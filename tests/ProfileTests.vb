@@ -25,10 +25,6 @@ Public Class ProfileTests
                End Sub
     End Function
 
-    Private Shared Function Row(ByVal main As frmMain, ByVal name As String) As SensePanelMoreItem
-        Return ListOf(main).Controls.OfType(Of SensePanelMoreItem)().First(Function(item) item.PrimaryText = name)
-    End Function
-
     <Fact>
     Public Sub NewProfileIsSavedInAFreeSlotAndListed()
         StartFresh()
@@ -77,15 +73,16 @@ Public Class ProfileTests
         Dim main As frmMain = ShowMain()
         Dim fields As String() = {"txtIP", "txtSubnet", "txtGateway", "txtDNS1", "txtDNS2"}
         Dim seen As New List(Of String)
+        Dim look As Action(Of SenseListControl) = Sub(list) seen.AddRange(fields.Select(Function(f) Box(list, f).Text & If(Box(list, f).Enabled, "", " locked")))
 
         User.Does(AddressOf main.mnuProfil.PerformClick,
                   New Action(Of Form)(Sub(window)
                       Dim list As SenseListControl = ListOf(window)
                       Box(list, "txtIP").Text = "10.3.0.5"
                       Press(CType(list("cbDHCP"), Control))
-                      seen.AddRange(fields.Select(Function(f) Box(list, f).Text & If(Box(list, f).Enabled, "", " locked")))
+                      look(list)
                       Press(CType(list("cbDHCP"), Control))
-                      seen.AddRange(fields.Select(Function(f) Box(list, f).Text & If(Box(list, f).Enabled, "", " locked")))
+                      look(list)
                       CType(window, frmEdit).mnuExit.PerformClick()
                   End Sub))
 

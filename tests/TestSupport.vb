@@ -15,7 +15,7 @@ Friend Module TestSupport
     ''' <summary>
     ''' The data files beside the program as the build left them.
     ''' </summary>
-    Private ReadOnly _pristine As Dictionary(Of String, String) = {"Config.xml", "Langua.xml"}.ToDictionary(Function(name) name, Function(name) File.ReadAllText(Path.Combine(getApplicationPath(), name)))
+    Private ReadOnly _pristine As Dictionary(Of String, String) = {"Config.xml", "Langua.xml"}.ToDictionary(Function(name) name, Function(name) File.ReadAllText(Path.Combine(AppFolder, name)))
 
     Public ReadOnly Property AppFolder() As String
         Get
@@ -125,6 +125,13 @@ Friend Module TestSupport
 
     Public Function ListOf(ByVal window As Form) As SenseListControl
         Return window.Controls.OfType(Of SenseListControl)().First()
+    End Function
+
+    ''' <summary>
+    ''' The list row of the profile with that name.
+    ''' </summary>
+    Public Function Row(ByVal window As Form, ByVal name As String) As SensePanelMoreItem
+        Return ListOf(window).Controls.OfType(Of SensePanelMoreItem)().First(Function(item) item.PrimaryText = name)
     End Function
 
     ''' <summary>

@@ -1,5 +1,5 @@
 ' Stand-in for OpenNETCF's notification LED of the Windows Mobile device. This machine has no such
-' LED, so a status that is set is only kept.
+' LED, so setting its status lights nothing.
 Namespace OpenNETCF.WindowsCE.Notification
 
     Public Class Led
@@ -9,10 +9,7 @@ Namespace OpenNETCF.WindowsCE.Notification
             [On] = 1
         End Enum
 
-        Private ReadOnly _states As New Dictionary(Of Integer, LedState)
-
         Public Sub SetLedStatus(ByVal index As Integer, ByVal state As LedState)
-            _states(index) = state
         End Sub
 
     End Class

@@ -18,11 +18,8 @@ Namespace StedySoft.SenseSDK
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
-            Using bold As New Font(Font, FontStyle.Bold), brush As New SolidBrush(ForeColor), format As New StringFormat
-                format.LineAlignment = StringAlignment.Center
-                format.Trimming = StringTrimming.EllipsisCharacter
-                format.FormatFlags = StringFormatFlags.NoWrap
-                e.Graphics.DrawString(Text, bold, brush, New RectangleF(6, 0, Width - 12, Height), format)
+            Using bold As New Font(Font, FontStyle.Bold)
+                SenseDrawing.DrawLine(e.Graphics, Text, bold, ForeColor, New Rectangle(6, 0, Width - 12, Height), StringAlignment.Near)
             End Using
         End Sub
 
