@@ -258,15 +258,17 @@ Public Class frmMain
         ' edit the choosen Item
         Dim item As SensePanelMoreItem = CType(Sender, SensePanelMoreItem)
 
+        ' Marks edit mode on every expansion. OnUpdateButtonClick reads it to choose between create
+        ' and update, and resets it after a save. pubName and pubIndex point at this item's profile.
+        myVars.pubProfilUpdate = True
+        myVars.pubName = item.PrimaryText
+        myVars.pubIndex = myFunctions.getRegkeyIndex(myVars.pubName)
+
         ' Children are built only on the first expansion. Later expansions reuse the existing text
         ' boxes and do not reload them from the registry.
         If item.Children.Count = 0 Then
-            ' Marks edit mode. OnUpdateButtonClick reads it to choose between create and update,
-            ' and resets it in its Finally block.
-            myVars.pubProfilUpdate = True
             mnuExit.Text = myVars.pubMi_Lang_Back
             myFunctions.writetoFile(Me.Name, "frmEdit_Load (" & myVars.pubMi_Lang_Back & ")", myVars.TraceLevel.Debug)
-            myVars.pubName = item.PrimaryText
             Try
                 Dim headerMessage As String
                 myFunctions.writetoFile(Me.Name, "edit profil " & myVars.pubName, myVars.TraceLevel.Debug)
@@ -278,7 +280,6 @@ Public Class frmMain
                     senseHeaderCtrl.Text = myVars.pubMsg_Lang_Profilcreate
                 End If
 
-                myVars.pubIndex = myFunctions.getRegkeyIndex(myVars.pubName)
                 myFunctions.writetoFile(Me.Name, "edit profil " & myVars.pubName & ", Index:" & myVars.pubIndex, myVars.TraceLevel.Debug)
                 ' Without a registry index no edit fields are built, and the item expands empty.
                 If myVars.pubIndex.Length = 0 Then Exit Sub
@@ -823,13 +824,15 @@ Public Class frmMain
             ' Restores the menus as if the panel had closed, then rebuilds the list.
             showMenuitems()
             writeList()
+            ' Reset after a save. A refused check keeps it, and it becomes True again whenever an
+            ' edit panel opens.
+            myVars.pubProfilUpdate = False
 
         Catch ex As Exception
             myFunctions.writetoFile("OnButtonClick (" & Me.Name & ")", ex.Message, myVars.TraceLevel.Exception)
             SenseMessageBox.Show("OnButtonClick" & vbNewLine & ex.Message, myVars.pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
         Finally
-            ' Reset in every case. It becomes True again only when a new edit panel is built.
-            myVars.pubProfilUpdate = False
+
         End Try
     End Sub
 

@@ -113,6 +113,34 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
+    Public Sub EditPanelSavesIntoItsOwnSlotAfterARefusalAndAfterOtherPanelsWereOpened()
+        StartFresh()
+        StoreProfile("1", "Office", "10.2.0.5", "255.255.0.0", "10.2.0.1")
+        StoreProfile("2", "Home", "10.1.0.5", "255.255.0.0", "10.1.0.1")
+        Dim main As frmMain = ShowMain()
+        Dim list As SenseListControl = ListOf(main)
+        Dim save As Action = Sub() Press(CType(list("ButtonItem"), Control))
+        Tap(Row(main, "Home"), Row(main, "Home").Width - 5)
+        Box(list, "txtIP").Text = "10.1"
+        Box(list, "txtDNS1").Text = "10.1.0.2"
+        Dim user As User = User.Does(save, "OK")
+        Box(list, "txtIP").Text = "10.1.0.60"
+        user.Boxes.AddRange(User.Does(save, "OK").Boxes)
+
+        For Each name As String In {"Office", "Home"}
+            Tap(Row(main, name), Row(main, name).Width - 5)
+            Tap(list.Controls(0), 5)
+        Next
+        Tap(Row(main, "Office"), Row(main, "Office").Width - 5)
+        Box(list, "txtName").Text = "Work"
+        Box(list, "txtDNS1").Text = "10.2.0.2"
+        user.Boxes.AddRange(User.Does(save, "OK").Boxes)
+
+        Assert.Equal({"Fehler: Ungültige Eingabe (IP)", "Info: Profil geändert (Home)", "Info: Profil geändert (Work)"}, user.Boxes)
+        Assert.Equal({"Work", "10.2.0.5", "Home", "10.1.0.60"}, {ProfileValue("1", "Name"), ProfileValue("1", "IP"), ProfileValue("2", "Name"), ProfileValue("2", "IP")})
+    End Sub
+
+    <Fact>
     Public Sub ActivatedProfileIsMarkedAndWrittenToTheAdapter()
         StartFresh("IPAddress=10.1.0.5", "Subnetmask=255.255.0.0", "DefaultGateway=10.1.0.1")
         StoreProfile("1", "Home", "10.1.0.5", "255.255.0.0", "10.1.0.1")
