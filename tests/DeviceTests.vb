@@ -44,8 +44,7 @@ Public Class DeviceTests
         StoreProfile("1", "Office", "10.2.0.5", "255.255.0.0", "10.2.0.1")
         Dim main As Wlan_Profiles.frmMain = ShowMain()
         Dim list As SenseListControl = ListOf(main)
-        Dim office As Control = Row(main, "Office")
-        Tap(office, office.Width - 5)
+        Open(Row(main, "Office"))
 
         Dim dns2 As SensePanelTextboxItem = CType(list("txtDNS2"), SensePanelTextboxItem)
         Assert.True(dns2.ClientRectangle.Bottom + list.Top > 188)

@@ -94,8 +94,7 @@ Public Class ProfileTests
         StartFresh()
         StoreProfile("3", "Office", "10.2.0.5", "255.255.0.0", "10.2.0.1")
         Dim main As frmMain = ShowMain()
-        Dim office As SensePanelMoreItem = Row(main, "Office")
-        Tap(office, office.Width - 5)
+        Open(Row(main, "Office"))
         Dim list As SenseListControl = ListOf(main)
         Assert.Equal("10.2.0.5", Box(list, "txtIP").Text)
         Assert.Equal("", main.mnuExit.Text)
@@ -120,7 +119,7 @@ Public Class ProfileTests
         Dim main As frmMain = ShowMain()
         Dim list As SenseListControl = ListOf(main)
         Dim save As Action = Sub() Press(CType(list("ButtonItem"), Control))
-        Tap(Row(main, "Home"), Row(main, "Home").Width - 5)
+        Open(Row(main, "Home"))
         Box(list, "txtIP").Text = "10.1"
         Box(list, "txtDNS1").Text = "10.1.0.2"
         Dim user As User = User.Does(save, "OK")
@@ -128,10 +127,10 @@ Public Class ProfileTests
         user.Boxes.AddRange(User.Does(save, "OK").Boxes)
 
         For Each name As String In {"Office", "Home"}
-            Tap(Row(main, name), Row(main, name).Width - 5)
+            Open(Row(main, name))
             Tap(list.Controls(0), 5)
         Next
-        Tap(Row(main, "Office"), Row(main, "Office").Width - 5)
+        Open(Row(main, "Office"))
         Box(list, "txtName").Text = "Work"
         Box(list, "txtDNS1").Text = "10.2.0.2"
         user.Boxes.AddRange(User.Does(save, "OK").Boxes)

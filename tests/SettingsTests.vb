@@ -46,8 +46,7 @@ Public Class SettingsTests
                                     Box(list, "txtBackupfile").Text = "\Backup2"
                                     Box(list, "txtTempPath").Textbox.Focus()
                                     Choose(CType(list("availLangua"), Control), "English")
-                                    Dim logPanel As Control = CType(list("MoreItem"), Control)
-                                    Tap(logPanel, logPanel.Width - 5)
+                                    Open(CType(list("MoreItem"), Control))
                                     Choose(CType(list("LogLevel"), Control), "Warnung")
                                     list.Controls.OfType(Of SensePanelNumericItem)().First().Value = 7
                                     Box(list, "txtLogFileSize").Text = "500"

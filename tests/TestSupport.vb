@@ -158,6 +158,13 @@ Friend Module TestSupport
     End Sub
 
     ''' <summary>
+    ''' A tap on the arrow at a more item's right end, which opens its children.
+    ''' </summary>
+    Public Sub Open(ByVal row As Control)
+        Tap(row, row.Width - 5)
+    End Sub
+
+    ''' <summary>
     ''' A click on the Windows Forms control an item hosts: its check box or button.
     ''' </summary>
     Public Sub Press(ByVal item As Control)

@@ -191,11 +191,6 @@ Namespace StedySoft.SenseSDK
             Me.Text = text
         End Sub
 
-        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
-            MyBase.OnTextChanged(e)
-            Invalidate()
-        End Sub
-
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
             Using bold As New Font(Font, FontStyle.Bold)
