@@ -278,9 +278,8 @@ Public Class frmEditConf
                     .ButtonAnimation = _buttonAnimation
                     .PrimaryText = pubMsg_Lang_PrimaryLogDays
                     .SecondaryText = pubMsg_Lang_SecondaryLogDays
-                    ' The days value starts at 5 when the children are built, not at a stored
-                    ' setting. It can go up to 30.
-                    .Value = 5
+                    ' The days value starts at the stored MaxLogfiles setting. It can go up to 30.
+                    .Value = pubMaxLogfiles
                     .Maximum = 30
                 End With
                 Dim mylabel As SensePanelTextboxItem = New SensePanelTextboxItem("TextBoxItem01")

@@ -61,7 +61,7 @@ Module myLangua
         pubMsg_Lang_TempPath_not_Exist = "Msg_TempPath_not_Exist"
         pubMsg_Lang_LogLevel = "Msg_LogLevel"
         pubMsg_Lang_LogConfig = "Msg_LogConfig"
-        pubMsg_Lang_PrimaryLogText = "Msg_PrimaryLogTex"
+        pubMsg_Lang_PrimaryLogText = "Msg_PrimaryLogText"
         pubMsg_Lang_SecondaryLogText = "Msg_SecondaryLogText"
         pubMsg_Lang_PrimaryLogDays = "Msg_PrimaryLogDays"
         pubMsg_Lang_SecondaryLogDays = "Msg_SecondaryLogDays"
@@ -177,6 +177,7 @@ Module myLangua
             pubMsg_Lang_Info = doc.GetElementsByTagName(pubMsg_Lang_Info).Item(0).Attributes(GUILangua).Value
             pubMsg_Lang_onoffErr = doc.GetElementsByTagName(pubMsg_Lang_onoffErr).Item(0).Attributes(GUILangua).Value
             pubMsg_Lang_CurrentSettings = doc.GetElementsByTagName(pubMsg_Lang_CurrentSettings).Item(0).Attributes(GUILangua).Value
+            pubMsg_Lang_Excp = doc.GetElementsByTagName(pubMsg_Lang_Excp).Item(0).Attributes(GUILangua).Value
             pubMsg_Lang_Success = doc.GetElementsByTagName(pubMsg_Lang_Success).Item(0).Attributes(GUILangua).Value
             pubMsg_Lang_XMLReadError = doc.GetElementsByTagName(pubMsg_Lang_XMLReadError).Item(0).Attributes(GUILangua).Value
             pubMsg_Lang_WrongXML = doc.GetElementsByTagName(pubMsg_Lang_WrongXML).Item(0).Attributes(GUILangua).Value

@@ -37,8 +37,10 @@ Public Class SettingsTests
     <Fact>
     Public Sub SettingsAreSavedToConfigXmlAndTheMainWindowTurnsEnglishForGood()
         StartFresh()
+        SetConfigValue("MaxLogfiles", "9")
         StoreProfile("1", "Office", "10.2.0.5", "255.255.0.0", "10.2.0.1")
         Dim main As frmMain = ShowMain()
+        Dim shownDays As Integer
 
         Dim user As User = User.Does(AddressOf main.mnuConfig.PerformClick,
             New Action(Of Form)(Sub(window)
@@ -48,12 +50,14 @@ Public Class SettingsTests
                                     Choose(CType(list("availLangua"), Control), "English")
                                     Open(CType(list("MoreItem"), Control))
                                     Choose(CType(list("LogLevel"), Control), "Warnung")
+                                    shownDays = list.Controls.OfType(Of SensePanelNumericItem)().First().Value
                                     list.Controls.OfType(Of SensePanelNumericItem)().First().Value = 7
                                     Box(list, "txtLogFileSize").Text = "500"
                                     Tap(list.Controls(0), 5)
                                     Press(CType(list("ButtonItem01"), Control))
                                 End Sub), "OK", "OK", "OK")
 
+        Assert.Equal(9, shownDays)
         Assert.Equal({"Fehler: Bitte Eingabe prüfen (LogFileSize)", "Wlan Profiles: Gespeichert"}, user.Boxes)
         Assert.Equal({"\Backup2.xml", "/tmp/WlanProfiles\", "en", "1", "7", "1000000"}, {"Backupfile", "TempPath", "GUILangua", "LogLevel", "MaxLogfiles", "LogFileSize"}.Select(Function(e) ConfigValue(e)))
         Assert.Equal({"New profile", "Settings", "Exit"}, {main.mnuProfil.Text, main.mnuConfig.Text, main.mnuExit.Text})
@@ -196,8 +200,8 @@ Public Class SettingsTests
         Dim user As User = User.Does(Sub() ShowMain(), "OK")
 
         Assert.Single(user.Boxes)
-        Assert.StartsWith("Msg_Excp: ", user.Boxes(0))
-        Assert.Equal({"Aktives Profil", "Msg_LogConfig", "Msg_PrimaryLogTex"}, {pubMsg_Lang_active_Profil, pubMsg_Lang_LogConfig, pubMsg_Lang_PrimaryLogText})
+        Assert.StartsWith("Ausnahme: ", user.Boxes(0))
+        Assert.Equal({"Aktives Profil", "Msg_LogConfig", "Msg_PrimaryLogText"}, {pubMsg_Lang_active_Profil, pubMsg_Lang_LogConfig, pubMsg_Lang_PrimaryLogText})
     End Sub
 
     <Fact>
