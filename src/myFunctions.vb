@@ -236,6 +236,7 @@ Module myFunctions
             End If
 
         Finally
+            closeRegkey(pubRegKey)
             Cursor.Current = Cursors.Default
         End Try
     End Sub
@@ -371,8 +372,9 @@ Module myFunctions
 
     ''' <summary>
     ''' Writes each profile subkey that has values as one element named after its Name value, with
-    ''' every registry value as an attribute, all inside a Profiles root. Keys cleared by
-    ''' deleteRegKey have no values and are skipped.
+    ''' every registry value as an attribute, all inside a Profiles root. A character that an XML
+    ''' name cannot hold, such as a space, is encoded in the element name; ImportXML reads the name
+    ''' from the Name attribute. Keys cleared by deleteRegKey have no values and are skipped.
     ''' </summary>
     Sub ExportXML()
 
@@ -414,7 +416,7 @@ Module myFunctions
                 For i = 0 To pubSubRegKey.SubKeyCount - 1
                     pubRegKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile\" & pubSubRegKey.GetSubKeyNames()(i).ToString())
                     If Not pubRegKey.ValueCount <= 0 Then
-                        .WriteStartElement(pubRegKey.GetValue("Name"))
+                        .WriteStartElement(XmlConvert.EncodeLocalName(pubRegKey.GetValue("Name")))
                         For v = 0 To pubRegKey.ValueCount - 1
                             .WriteAttributeString(pubRegKey.GetValueNames()(v), pubRegKey.GetValue(pubRegKey.GetValueNames()(v)))
                         Next
@@ -431,7 +433,7 @@ Module myFunctions
             SenseMessageBox.Show("ExportXML" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             pubDefErrFlg = True
         Finally
-            writer.Close()
+            If Not writer Is Nothing Then writer.Close()
         End Try
 
     End Sub
@@ -470,13 +472,12 @@ Module myFunctions
                             If .AttributeCount = 10 Then
                                 pubxmlFromCnt += 1
                                 pubIndex = ""
+                                ' Defaults for this profile. An isActive or Adapter attribute read
+                                ' below replaces them.
+                                writeReg.isUpdate = False
+                                writeReg.isActive = "0"
+                                writeReg.myAdapter = pubAdapterName
                                 While .MoveToNextAttribute()
-                                    ' These defaults are applied again before every attribute. An
-                                    ' isActive or Adapter value from the file is kept only when it
-                                    ' is the last attribute read.
-                                    writeReg.isUpdate = False
-                                    writeReg.isActive = "0"
-                                    writeReg.myAdapter = pubAdapterName
                                     ' Attribute names are matched case-sensitively against the
                                     ' registry value names that ExportXML writes. Unknown names
                                     ' are ignored.
@@ -525,11 +526,13 @@ Module myFunctions
             SenseMessageBox.Show("ImportXML" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             pubDefErrFlg = True
         Finally
-            ' Counters are reset and the AvailableLangua table is removed in every case, so
-            ' getConfig can add it again.
+            ' Counters are reset in every case. The AvailableLangua table is removed only after an
+            ' import that went through, so getConfig can add it again in the reload that follows;
+            ' a failed or cancelled import gets no reload and keeps it.
+            If Not reader Is Nothing Then reader.Close()
             pubxmlCounter = 0
             pubxmlFromCnt = 0
-            If Not pubAvailLangua.Tables("AvailableLangua") Is Nothing Then
+            If Not pubDefErrFlg AndAlso Not pubAvailLangua.Tables("AvailableLangua") Is Nothing Then
                 pubAvailLangua.Tables.Remove("AvailableLangua")
             End If
         End Try
@@ -624,10 +627,10 @@ Module myFunctions
 
     ''' <summary>
     ''' Keeps a focused text box visible above the input panel. Example: visible height 188 and item
-    ''' bottom 230 give an offset of 42, so the list scrolls by -42. When a non-text item gets
-    ''' focus, a non-zero offset passed in is scrolled back.
+    ''' bottom 230 give an offset of 42, so the list scrolls by -42 and the caller's _sipOffset
+    ''' keeps 42. When a non-text item gets focus, that offset is scrolled back.
     ''' </summary>
-    Sub HandleSip(ByVal Sip As Microsoft.WindowsCE.Forms.InputPanel, ByVal senseListCtrl As StedySoft.SenseSDK.SenseListControl, ByVal _sipOffset As Int32)
+    Sub HandleSip(ByVal Sip As Microsoft.WindowsCE.Forms.InputPanel, ByVal senseListCtrl As StedySoft.SenseSDK.SenseListControl, ByRef _sipOffset As Int32)
         Try
             If (Sip.Enabled) Then
                 Dim item As StedySoft.SenseSDK.SenseListControl.ISenseListItem = senseListCtrl.FocusedItem
@@ -699,10 +702,10 @@ Module myFunctions
             SenseMessageBox.Show("_getAppFromResource" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally
-            sr.Close()
-            sw.Close()
-            sr.Close()
-            FileStream.Close()
+            If Not sr Is Nothing Then sr.Close()
+            If Not sw Is Nothing Then sw.Close()
+            If Not sr Is Nothing Then sr.Close()
+            If Not FileStream Is Nothing Then FileStream.Close()
         End Try
 
     End Function
@@ -1188,7 +1191,7 @@ Module myFunctions
             'open folder dialog
             FolderDlg.OpenDialog()
 
-            Return IIf(Not FolderDlg.Folder = String.Empty, IIf(FolderDlg.Folder.LastIndexOf("\") = FolderDlg.Folder.Length, FolderDlg.Folder, FolderDlg.Folder & "\"), "")
+            Return IIf(Not FolderDlg.Folder = String.Empty, IIf(FolderDlg.Folder.LastIndexOf("\") = FolderDlg.Folder.Length - 1, FolderDlg.Folder, FolderDlg.Folder & "\"), "")
         Catch ex As Exception
             writetoFile("openfile (myFunctions)", ex.Message, 2)
             Return ""

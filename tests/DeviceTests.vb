@@ -1,3 +1,4 @@
+Imports System.IO
 Imports StedySoft.SenseSDK
 Imports Xunit
 
@@ -16,6 +17,21 @@ Public Class DeviceTests
         Assert.Empty(User.Does(AddressOf main.mnuActiveStatus.PerformClick).Boxes)
         Assert.Equal(21, WiFiState())
         Assert.True(main.mnuActiveStatus.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub WlanMenuWithTheTempFolderGoneSaysSoAndLeavesTheRadio()
+        StartFresh("WiFi=on")
+        Dim main As Wlan_Profiles.frmMain = ShowMain()
+        Dim temp As String = Wlan_Profiles.pubTempPath.Replace("\", "/").TrimEnd("/"c)
+        Directory.Delete(temp, True)
+        File.WriteAllText(temp, "")
+        Try
+            Assert.Equal({"Fehler: Tempordner nicht vorhanden"}, User.Does(AddressOf main.mnuActiveStatus.PerformClick, "OK").Boxes)
+            Assert.Equal(21, WiFiState())
+        Finally
+            File.Delete(temp)
+        End Try
     End Sub
 
     <Fact>

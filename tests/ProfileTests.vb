@@ -202,7 +202,7 @@ Public Class ProfileTests
     <Fact>
     Public Sub ExportedProfilesAreImportedIntoSlotsOfTheirOwnAndDuplicatesAreAskedAbout()
         StartFresh()
-        StoreProfile("1", "Home", "10.1.0.5", "255.255.0.0", "10.1.0.1")
+        StoreProfile("1", "My Home", "10.1.0.5", "255.255.0.0", "10.1.0.1")
         StoreProfile("2", "Office", "10.2.0.5", "255.255.255.0", "10.2.0.1")
         StoreProfile("3", "Roaming", "DHCP", "DHCP", "DHCP", dhcp:=1)
         Dim main As frmMain = ShowMain()
@@ -210,13 +210,18 @@ Public Class ProfileTests
         File.Delete(backup)
 
         Assert.Equal({"Fehler: Kein Exportordner gewählt"}, User.Does(AddressOf main.mnuExport.PerformClick, "Cancel", "OK").Boxes)
+        Directory.CreateDirectory(backup)
+        Assert.StartsWith("Fehler: ExportXML", User.Does(AddressOf main.mnuExport.PerformClick, "OK", "OK").Boxes.Single())
+        Directory.Delete(backup)
+        User.Does(AddressOf main.mnuImport.PerformClick, "Cancel", "OK")
+        Assert.Empty(User.Does(AddressOf main.mnuConfig.PerformClick, New Action(Of Form)(Sub(window) CType(window, frmEditConf).mnuExit.PerformClick())).Boxes)
         User.Does(AddressOf main.mnuExport.PerformClick, "OK", "OK")
         Assert.Equal(3, Xml.Linq.XDocument.Load(backup).Root.Elements().Count())
         Registry.CurrentUser.DeleteSubKeyTree("Software\Teltatec")
 
         Dim import As User = User.Does(AddressOf main.mnuImport.PerformClick, "OK", "OK")
         Assert.Equal({"Import: 3 von 3 Profilen übernommen"}, import.Boxes)
-        Assert.Equal(3, {"Home", "Office", "Roaming"}.Select(Function(n) SlotOf(n)).Distinct().Count())
+        Assert.Equal(3, {"My Home", "Office", "Roaming"}.Select(Function(n) SlotOf(n)).Distinct().Count())
         Assert.Equal("DHCP", ProfileValue(SlotOf("Roaming"), "IP"))
 
         Dim again As User = User.Does(AddressOf main.mnuImport.PerformClick, "OK", "Yes", "Yes", "Yes", "OK")
