@@ -133,6 +133,7 @@ Public Class frmMain
             ' Each subkey under Profile is one profile. Only subkeys with exactly 10 values are
             ' listed.
             For iItem = 0 To regKey.SubKeyCount - 1
+                myFunctions.closeRegkey(regSubKey)
                 regSubKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile\" & regKey.GetSubKeyNames()(iItem).ToString)
                 If Not regSubKey Is Nothing Then
                     ' A profile counts as active only when it has exactly 10 values and its IP,
@@ -157,7 +158,7 @@ Public Class frmMain
                         itemMore = New SensePanelMoreItem("aktiveMoreItem" & iItem.ToString("0#"))
                         ' Collects the names of active profiles, each followed by "||", for
                         ' example "Home||Office||". The second loop skips any profile whose name
-                        ' plus "||" occurs in this string, so no profile appears in both groups.
+                        ' is a whole entry of this string, so no profile appears in both groups.
                         _tmpAktiveProfil = CStr(IIf(_tmpAktiveProfil Is Nothing OrElse _tmpAktiveProfil.Length = 0, regSubKey.GetValue("Name") & "||", _tmpAktiveProfil & regSubKey.GetValue("Name") & "||"))
                         itemMore.ButtonAnimation = _buttonAnimation
                         itemMore.ProcessEntireButton = _processEntireButton
@@ -174,6 +175,7 @@ Public Class frmMain
 
             ' andere Profile suchen und anzeigen
             For i = 0 To regKey.SubKeyCount - 1
+                myFunctions.closeRegkey(regSubKey)
                 regSubKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile\" & regKey.GetSubKeyNames()(i).ToString)
                 If Not regSubKey Is Nothing Then
                     If regSubKey.ValueCount = 10 Then
@@ -181,7 +183,7 @@ Public Class frmMain
                             _tmpAktiveProfil = ""
                         End If
 
-                        If _tmpAktiveProfil.IndexOf(regSubKey.GetValue("Name").ToString & "||") < 0 Then
+                        If ("||" & _tmpAktiveProfil).IndexOf("||" & regSubKey.GetValue("Name").ToString & "||") < 0 Then
                             ' The "other" divider is added once, before the first inactive
                             ' profile.
                             If itmCheckOther Then
@@ -285,7 +287,7 @@ Public Class frmMain
                 If myVars.pubIndex.Length = 0 Then Exit Sub
 
                 If myVars.pubName.Length > 0 Then
-                    ' Opened writable. myStatus_Click closes this key later.
+                    ' Opened writable. Closed in Finally once the fields are filled.
                     myVars.pubRegKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile\" & myVars.pubIndex, True)
                 End If
 
@@ -433,7 +435,7 @@ Public Class frmMain
                 myFunctions.writetoFile("writeList (" & Me.Name & ")", ex.Message, myVars.TraceLevel.Exception)
                 SenseMessageBox.Show("writeList" & vbNewLine & ex.Message, myVars.pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Finally
-
+                myFunctions.closeRegkey(myVars.pubRegKey)
             End Try
         End If
 
@@ -612,7 +614,7 @@ Public Class frmMain
             myFunctions.writetoFile("myStatus_Click (" & Me.Name & ")", ex.Message, myVars.TraceLevel.Warning)
             SenseMessageBox.Show("myStatus_Click" & vbNewLine & myVars.pubMsg_Lang_onoffErr & vbNewLine & ex.Message, myVars.pubMsg_Lang_Info, SenseMessageBoxButtons.OK)
         Finally
-            ' Closes pubRegKey in every case, including a key left open by the edit panel.
+            ' Closes pubRegKey in every case.
             myFunctions.closeRegkey(myVars.pubRegKey)
         End Try
 
