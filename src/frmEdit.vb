@@ -26,13 +26,13 @@ Public Class frmEdit
         ' pubName.
         pubProfilUpdate = False
         pubIndex = ""
-        writetoFile(Me.Name, "frmEdit_Load (" & pubMi_Lang_Back & ")", 0)
+        writetoFile(Me.Name, "frmEdit_Load (" & pubMi_Lang_Back & ")", TraceLevel.Debug)
 
         writeList()
     End Sub
 
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
-        writetoFile("miExit_Click (" & Me.Name & ")", "exit editform", 0)
+        writetoFile("miExit_Click (" & Me.Name & ")", "exit editform", TraceLevel.Debug)
         ' Clearing pubName makes the next open of this form start in create mode, because
         ' writeList branches on its length.
         pubName = ""
@@ -47,7 +47,7 @@ Public Class frmEdit
     ''' </summary>
     Private Sub OnCheckboxTextStatusChanged(ByVal Sender As Object, ByVal Status As ItemStatus)
         Try
-            writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", "call function", 0)
+            writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", "call function", TraceLevel.Debug)
             Dim sCheckStatus As ItemStatus = CType(Sender, SensePanelCheckboxItem).Status
             Dim cmbIP As SensePanelTextboxItem = CType(senseListCtrl.Item("txtIP"), SensePanelTextboxItem)
             Dim cmbSubnet As SensePanelTextboxItem = CType(senseListCtrl.Item("txtSubnet"), SensePanelTextboxItem)
@@ -75,7 +75,7 @@ Public Class frmEdit
             cmbDNS1.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
             cmbDNS2.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
         Catch ex As Exception
-            writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", ex.Message, 1)
+            writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", ex.Message, TraceLevel.Warning)
             SenseAPIs.SenseMessageBox.Show(ex.Message, pubMsg_Lang_Error)
         End Try
     End Sub
@@ -98,7 +98,7 @@ Public Class frmEdit
             ' The message names the field by rewriting the control name: "txtName" becomes "
             ' (Name" and then gets a closing ")".
             If cmbName.Text.Length < 1 Then
-                writetoFile("OnButtonClick (" & Me.Name & ")", "empty profilname", 1)
+                writetoFile("OnButtonClick (" & Me.Name & ")", "empty profilname", TraceLevel.Warning)
                 cmbName.Textbox.BackColor = Color.Red
                 cmbName.Textbox.Focus()
                 SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & cmbName.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
@@ -109,7 +109,7 @@ Public Class frmEdit
             ' its unchanged name.
             If Not pubProfilUpdate OrElse (pubProfilUpdate And pubChangeName) Then
                 If ifProfilExist(cmbName.Text, False) Then
-                    writetoFile("OnButtonClick (" & Me.Name & ")", "profil " & cmbName.Text & " exist", 1)
+                    writetoFile("OnButtonClick (" & Me.Name & ")", "profil " & cmbName.Text & " exist", TraceLevel.Warning)
                     SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_Check_Profil_Exist, pubMsg_Lang_Error)
                     cmbName.Textbox.BackColor = Color.Red
                     cmbName.Textbox.Focus()
@@ -143,7 +143,7 @@ Public Class frmEdit
             ' Every save writes the profile as not active, whatever it was before.
             writeReg.isActive = "0"
 
-            writetoFile("OnButtonClick (" & Me.Name & ")", "update profil (" & cmbName.Text & ")", 0)
+            writetoFile("OnButtonClick (" & Me.Name & ")", "update profil (" & cmbName.Text & ")", TraceLevel.Debug)
             writeReg.isUpdate = pubProfilUpdate
             writeReg.writeKey(False)
 
@@ -158,7 +158,7 @@ Public Class frmEdit
             frmMain.writeList()
             Me.Close()
         Catch ex As Exception
-            writetoFile("OnButtonClick (" & Me.Name & ")", ex.Message, 2)
+            writetoFile("OnButtonClick (" & Me.Name & ")", ex.Message, TraceLevel.Exception)
             SenseAPIs.SenseMessageBox.Show("OnButtonClick" & vbNewLine & ex.Message, pubMsg_Lang_Error)
         Finally
             ' This also runs after the Exit Sub in each failed check. A second Save attempt on the
@@ -180,7 +180,7 @@ Public Class frmEdit
     ''' </summary>
     Private Sub writeList()
         Try
-            writetoFile(Me.Name, "edit profil " & pubName, 0)
+            writetoFile(Me.Name, "edit profil " & pubName, TraceLevel.Debug)
 
             Dim lstDivTextTitle As String
             If pubName.Length > 0 Then
@@ -203,7 +203,7 @@ Public Class frmEdit
             _itmCounter += 1
 
             pubIndex = getRegkeyIndex(pubName)
-            writetoFile(Me.Name, "edit profil " & pubName & ", Index:" & pubIndex, 0)
+            writetoFile(Me.Name, "edit profil " & pubName & ", Index:" & pubIndex, TraceLevel.Debug)
             ' An empty index leaves only the cleared list. The Finally block still calls EndUpdate
             ' to balance BeginUpdate.
             If pubIndex.Length = 0 Then
@@ -239,7 +239,7 @@ Public Class frmEdit
                         ' it instead.
                         txt.Textbox.Focus()
                     End If
-                    writetoFile(Me.Name, "ProfilName " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "ProfilName " & txt.LabelText, TraceLevel.Debug)
                 End If
                 If ii.Equals(2) Then
                     txt.LabelText = pubMsg_Lang_IP
@@ -257,7 +257,7 @@ Public Class frmEdit
                             txt.Enabled = False
                         End If
                     End If
-                    writetoFile(Me.Name, "IP " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "IP " & txt.LabelText, TraceLevel.Debug)
                 End If
                 If ii.Equals(3) Then
                     txt.LabelText = pubMsg_Lang_Subnet
@@ -274,7 +274,7 @@ Public Class frmEdit
                             txt.Enabled = False
                         End If
                     End If
-                    writetoFile(Me.Name, "Subnet " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "Subnet " & txt.LabelText, TraceLevel.Debug)
                 End If
                 If ii.Equals(4) Then
                     txt.LabelText = pubMsg_Lang_Gateway
@@ -289,7 +289,7 @@ Public Class frmEdit
                             txt.Enabled = False
                         End If
                     End If
-                    writetoFile(Me.Name, "Gateway " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "Gateway " & txt.LabelText, TraceLevel.Debug)
                 End If
                 If ii.Equals(5) Then
                     txt.LabelText = pubMsg_Lang_DNS1
@@ -304,7 +304,7 @@ Public Class frmEdit
                             txt.Enabled = False
                         End If
                     End If
-                    writetoFile(Me.Name, "DNS1 " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "DNS1 " & txt.LabelText, TraceLevel.Debug)
                 End If
                 If ii.Equals(6) Then
                     txt.LabelText = pubMsg_Lang_DNS2
@@ -319,7 +319,7 @@ Public Class frmEdit
                             txt.Enabled = False
                         End If
                     End If
-                    writetoFile(Me.Name, "DNS2 " & txt.LabelText, 0)
+                    writetoFile(Me.Name, "DNS2 " & txt.LabelText, TraceLevel.Debug)
                 End If
 
                 senseListCtrl.AddItem(txt)
@@ -377,7 +377,7 @@ Public Class frmEdit
             AddHandler sip.EnabledChanged, AddressOf sip_EnabledChanged
             senseListCtrl.EndUpdate()
         Catch ex As Exception
-            writetoFile("writeList (" & Me.Name & ")", ex.Message, 1)
+            writetoFile("writeList (" & Me.Name & ")", ex.Message, TraceLevel.Warning)
             SenseAPIs.SenseMessageBox.Show("writeList" & vbNewLine & ex.Message, pubMsg_Lang_Error)
         Finally
             senseListCtrl.EndUpdate()

@@ -12,7 +12,7 @@ Public Class frmEditConf
     End Function
 
     Private Sub frmEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        writetoFile(Me.Name, "frmEdit_Load", 0)
+        writetoFile(Me.Name, "frmEdit_Load", TraceLevel.Debug)
         With mnuExit
             .Text = pubMi_Lang_Back
         End With
@@ -44,7 +44,7 @@ Public Class frmEditConf
             ' at least two digits.
             _itmCounter += 1
             senseListCtrl.AddItem(New SensePanelDividerItem("DividerItem" & _itmCounter.ToString("0#"), pubMi_Lang_Config))
-            writetoFile(Me.Name, "writeList", 0)
+            writetoFile(Me.Name, "writeList", TraceLevel.Debug)
             ' The loop runs once with i = 1, giving item names "LanguaItem01" and "ButtonItem01".
             For i As Integer = 1 To 1
                 mylabel = New SensePanelTextboxItem
@@ -113,7 +113,7 @@ Public Class frmEditConf
             senseListCtrl.EndUpdate()
 
         Catch ex As Exception
-            writetoFile("writeList (" & Me.Name & ")", ex.Message, 2)
+            writetoFile("writeList (" & Me.Name & ")", ex.Message, TraceLevel.Exception)
             SenseAPIs.SenseMessageBox.Show("writeList" & ex.Message, pubMsg_Lang_Error)
         Finally
             senseListCtrl.EndUpdate()
@@ -135,13 +135,13 @@ Public Class frmEditConf
             senseListCtrl.Focus()
 
         Catch ex As Exception
-            writetoFile("getFolder (" & Me.Name & ")", ex.Message, 2)
+            writetoFile("getFolder (" & Me.Name & ")", ex.Message, TraceLevel.Exception)
             SenseAPIs.SenseMessageBox.Show("getFolder" & ex.Message, pubMsg_Lang_Error)
         End Try
     End Sub
 
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
-        writetoFile(Me.Name, "mnuExit_Click", 0)
+        writetoFile(Me.Name, "mnuExit_Click", TraceLevel.Debug)
         Me.Close()
     End Sub
 
@@ -170,7 +170,7 @@ Public Class frmEditConf
                 ' "txtBackupfile" becomes " (Backupfile", and the closing ")" completes it as "
                 ' (Backupfile)".
                 SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylabel2.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
-                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel2.Name.Replace("txt", " (") & ")", 1)
+                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel2.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
                 Exit Sub
             Else
                 ' check if .xml is at and of file
@@ -182,7 +182,7 @@ Public Class frmEditConf
                 mylabel3.Textbox.BackColor = System.Drawing.Color.Red
                 mylabel3.Textbox.Focus()
                 SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylabel3.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
-                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel3.Name.Replace("txt", " (") & ")", 1)
+                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel3.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
                 Exit Sub
             Else
                 ' check if \ is at end of path
@@ -235,7 +235,7 @@ Public Class frmEditConf
                 End If
 
             Catch ex As Exception
-                writetoFile(Me.Name, ex.Message, 2)
+                writetoFile(Me.Name, ex.Message, TraceLevel.Exception)
                 SenseAPIs.SenseMessageBox.Show(ex.Message, pubMsg_Lang_Error)
             End Try
             ' This runs even when the inner Try caught an exception, so the main screen is rebuilt
@@ -247,7 +247,7 @@ Public Class frmEditConf
             frmMain.writeList()
             Me.Close()
         Catch ex As Exception
-            writetoFile("OnButtonClick (" & Me.Name & ")", ex.Message, 2)
+            writetoFile("OnButtonClick (" & Me.Name & ")", ex.Message, TraceLevel.Exception)
             SenseAPIs.SenseMessageBox.Show("OnButtonClick" & vbNewLine & ex.Message, pubMsg_Lang_Error)
         Finally
             ' Finally also runs after the Exit Sub paths above, so the flag is reset on every

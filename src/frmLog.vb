@@ -47,7 +47,7 @@ Public Class frmLog
 
             ' Me.Name is "ChangeLog", as set in InitializeComponent, so log entries show that name
             ' rather than frmLog.
-            myFunctions.writetoFile(Me.Name, "frmLog_Load", 0)
+            myFunctions.writetoFile(Me.Name, "frmLog_Load", myVars.TraceLevel.Debug)
 
             myVars.pubFormname = Me.Name
 
@@ -163,7 +163,7 @@ Public Class frmLog
         Catch ex As Exception
             ' The form name goes into the first argument here, unlike the normal entries, which
             ' pass the method name second.
-            myFunctions.writetoFile("frmLog_Load (" & Me.Name & ")", ex.Message, 1)
+            myFunctions.writetoFile("frmLog_Load (" & Me.Name & ")", ex.Message, myVars.TraceLevel.Warning)
             StedySoft.SenseSDK.DrawingCE.SenseAPIs.SenseMessageBox.Show("frmLog_Load" & ex.Message, myVars.pubMsg_Lang_Error, StedySoft.SenseSDK.SenseMessageBoxButtons.OK)
         End Try
     End Sub
@@ -171,7 +171,7 @@ Public Class frmLog
 #End Region
 
     Private Sub myExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miBack.Click
-        myFunctions.writetoFile(Me.Name, "myExit_Click", 0)
+        myFunctions.writetoFile(Me.Name, "myExit_Click", myVars.TraceLevel.Debug)
         ' The entry is written before Close, so it is logged even if closing raises an exception.
         Me.Close()
     End Sub

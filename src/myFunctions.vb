@@ -156,7 +156,7 @@ Module myFunctions
             End If
 
         Catch ex As Exception
-            writetoFile("SetActive (myFunctions)", ex.Message, 2)
+            writetoFile("SetActive (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("SetActive" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
         Finally
             closeRegkey(pubRegKey)
@@ -188,7 +188,7 @@ Module myFunctions
             _led.SetLedStatus(1, OpenNETCF.WindowsCE.Notification.Led.LedState.Off)
 
         Catch ex As Exception
-            writetoFile("onOffWifi (myFunctions)", ex.Message, 2)
+            writetoFile("onOffWifi (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("onOffWifi" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
         Finally
             deleteTempFile()
@@ -203,7 +203,7 @@ Module myFunctions
     Sub deleteRegKey(ByVal Profil As String)
 
         Try
-            writetoFile("deleteRegKey (myFunction)", "delete profil (" & pubName & ")", 0)
+            writetoFile("deleteRegKey (myFunction)", "delete profil (" & pubName & ")", TraceLevel.Debug)
             Cursor.Current = Cursors.WaitCursor
 
             Dim delValueNames() As String
@@ -219,7 +219,7 @@ Module myFunctions
             Next
             _delCounter = 0
         Catch ex As Exception
-            writetoFile("deleteRegKey (myFunctions)", ex.Message, 2)
+            writetoFile("deleteRegKey (myFunctions)", ex.Message, TraceLevel.Exception)
             ' On failure the key is closed, 500 ms pass and the call repeats. The third
             ' consecutive failure shows the error, resets _delCounter and clears pubDefErrFlg. A
             ' success also resets the counter.
@@ -250,7 +250,7 @@ Module myFunctions
         Dim ds As New DataSet
 
         Try
-            writetoFile("getConfig (myFunctions)", "call getConfig", 0)
+            writetoFile("getConfig (myFunctions)", "call getConfig", TraceLevel.Debug)
             doc.Load(getApplicationPath() & "\Config.xml")
             ' Each CheckxmlNode call adds a missing element, using the current value as the
             ' default, before the line after it reads Item(0). Keep check and read in this order.
@@ -314,7 +314,7 @@ Module myFunctions
                 pubAvailLangua.Tables("AvailableLangua").Rows.Add(dr)
             Next
         Catch ex As Exception
-            writetoFile("getConfig (myFunctions)", ex.Message, 2)
+            writetoFile("getConfig (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getConfig" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Errflg = True
         Finally
@@ -357,7 +357,7 @@ Module myFunctions
                 refDS = Nothing
             End If
         Catch ex As Exception
-            writetoFile("CleanupDataset (myFunctions)", ex.Message, 2)
+            writetoFile("CleanupDataset (myFunctions)", ex.Message, TraceLevel.Exception)
         End Try
     End Sub
 
@@ -378,7 +378,7 @@ Module myFunctions
     ''' </summary>
     Sub ExportXML()
 
-        writetoFile("ExportXML (myFunction)", "export profiles", 0)
+        writetoFile("ExportXML (myFunction)", "export profiles", TraceLevel.Debug)
 
         Dim backupFilename As String
         ' UnicodeEncoding makes the export a UTF-16 file.
@@ -389,19 +389,19 @@ Module myFunctions
         ' On cancel openfile returns "", so removing the backup name leaves an empty string.
         If backupFilename.Replace(pubBackupfile, "") Is Nothing OrElse backupFilename.Replace(pubBackupfile, "").Length = 0 Then
             SenseMessageBox.Show(pubMsg_Lang_No_Export_File, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
-            writetoFile("ExportXML (myFunction)", "export profiles (" & pubMsg_Lang_No_Export_File & ")", 1)
+            writetoFile("ExportXML (myFunction)", "export profiles (" & pubMsg_Lang_No_Export_File & ")", TraceLevel.Warning)
             pubDefErrFlg = True
             Exit Sub
         End If
 
         If backupFilename Is Nothing OrElse backupFilename.Length < 4 Then
             SenseMessageBox.Show(pubMsg_Lang_No_Export_File, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
-            writetoFile("ExportXML (myFunction)", "export profiles (" & pubMsg_Lang_No_Export_File & ")", 1)
+            writetoFile("ExportXML (myFunction)", "export profiles (" & pubMsg_Lang_No_Export_File & ")", TraceLevel.Warning)
             pubDefErrFlg = True
             Exit Sub
         End If
 
-        writetoFile("ExportXML (myFunction)", "export profiles to (" & backupFilename & ")", 0)
+        writetoFile("ExportXML (myFunction)", "export profiles to (" & backupFilename & ")", TraceLevel.Debug)
 
         Try
             writer = New XmlTextWriter(backupFilename, fs)
@@ -429,7 +429,7 @@ Module myFunctions
             End With
             SenseMessageBox.Show(pubMsg_Lang_Export_Success & vbCrLf & backupFilename.Replace(pubBackupfile, "") & vbCrLf & pubBackupfile, pubMsg_Lang_Export_Info, SenseMessageBoxButtons.OK)
         Catch ex As Exception
-            writetoFile("ExportXML (myFunctions)", ex.Message, 2)
+            writetoFile("ExportXML (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("ExportXML" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             pubDefErrFlg = True
         Finally
@@ -522,7 +522,7 @@ Module myFunctions
             End With
 
         Catch ex As Exception
-            writetoFile("ImportXML (myFunctions)", ex.Message, 2)
+            writetoFile("ImportXML (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("ImportXML" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             pubDefErrFlg = True
         Finally
@@ -653,7 +653,7 @@ Module myFunctions
                 End If
             End If
         Catch ex As Exception
-            writetoFile("HandleSip (myFunctions)", ex.Message, 2)
+            writetoFile("HandleSip (myFunctions)", ex.Message, TraceLevel.Exception)
         End Try
     End Sub
 
@@ -698,7 +698,7 @@ Module myFunctions
             Return True
 
         Catch ex As Exception
-            writetoFile("_getAppFromResource (myFunctions)", ex.Message, 2)
+            writetoFile("_getAppFromResource (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("_getAppFromResource" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally
@@ -737,7 +737,7 @@ Module myFunctions
 
             Return myIndex
         Catch ex As Exception
-            writetoFile("getRegkeyIndex (myFunctions)", ex.Message, 2)
+            writetoFile("getRegkeyIndex (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getRegkeyIndex" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return ""
         End Try
@@ -771,7 +771,7 @@ Module myFunctions
 
             Return myIndex
         Catch ex As Exception
-            writetoFile("getFreeIndex (myFunctions)", ex.Message, 2)
+            writetoFile("getFreeIndex (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getFreeIndex" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return ""
         End Try
@@ -786,7 +786,7 @@ Module myFunctions
                         System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor.ToString & "." & _
                         System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Build.ToString
         Catch ex As Exception
-            writetoFile("getVersion (myFunctions)", ex.Message, 2)
+            writetoFile("getVersion (myFunctions)", ex.Message, TraceLevel.Exception)
             getVersion = "unknown"
         End Try
     End Function
@@ -808,7 +808,7 @@ Module myFunctions
             End If
             Return True
         Catch ex As Exception
-            writetoFile("checkDirectory (myFunctions)", ex.Message, 2)
+            writetoFile("checkDirectory (myFunctions)", ex.Message, TraceLevel.Exception)
             Return False
         End Try
     End Function
@@ -839,7 +839,7 @@ Module myFunctions
             myReturn = True
             Return myReturn
         Catch ex As Exception
-            writetoFile("writetoProfil (myFunctions)", ex.Message, 2)
+            writetoFile("writetoProfil (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("writetoProfil" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return myReturn
         Finally
@@ -1058,7 +1058,7 @@ Module myFunctions
                 RegValue.myProfilIndex = ""
 
             Catch ex As Exception
-                writetoFile("writeKey (myFunctions)", ex.Message, 2)
+                writetoFile("writeKey (myFunctions)", ex.Message, TraceLevel.Exception)
                 SenseMessageBox.Show("writeKey" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
                 pubDefErrFlg = True
             Finally
@@ -1118,7 +1118,7 @@ Module myFunctions
             Return envalue
 
         Catch ex As Exception
-            writetoFile("getRegValues (myFunctions)", ex.Message, 2)
+            writetoFile("getRegValues (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getRegValues" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return ex.Message
         Finally
@@ -1165,7 +1165,7 @@ Module myFunctions
 
             Return False
         Catch ex As Exception
-            writetoFile("ifProfilExist (myFunctions)", ex.Message, 2)
+            writetoFile("ifProfilExist (myFunctions)", ex.Message, TraceLevel.Exception)
             Return False
         End Try
     End Function
@@ -1193,7 +1193,7 @@ Module myFunctions
 
             Return IIf(Not FolderDlg.Folder = String.Empty, IIf(FolderDlg.Folder.LastIndexOf("\") = FolderDlg.Folder.Length - 1, FolderDlg.Folder, FolderDlg.Folder & "\"), "")
         Catch ex As Exception
-            writetoFile("openfile (myFunctions)", ex.Message, 2)
+            writetoFile("openfile (myFunctions)", ex.Message, TraceLevel.Exception)
             Return ""
         End Try
 
@@ -1208,7 +1208,7 @@ Module myFunctions
             If TextboxItem.Text = "" Then
                 TextboxItem.Textbox.BackColor = Color.Red
                 TextboxItem.Textbox.Focus()
-                writetoFile("checkIP (myFunctions)", "no data", 1)
+                writetoFile("checkIP (myFunctions)", "no data", TraceLevel.Warning)
                 ' The field is named from the control name with "txt" turned into " (", so a
                 ' control named txtIP shows " (IP)".
                 SenseMessageBox.Show(pubMsg_Lang_CheckInput & TextboxItem.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
@@ -1216,18 +1216,18 @@ Module myFunctions
             ElseIf Not TextboxItem.Text = "DHCP" Then
                 myReturn = rgx.IsMatch(TextboxItem.Text)
                 If Not myReturn Then
-                    writetoFile("checkIP (myFunctions)", "no valid data (" & TextboxItem.Text & ")", 1)
+                    writetoFile("checkIP (myFunctions)", "no valid data (" & TextboxItem.Text & ")", TraceLevel.Warning)
                     SenseMessageBox.Show(pubMsg_Lang_WrongInput & TextboxItem.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
                     TextboxItem.Textbox.BackColor = Color.Red
                     TextboxItem.Textbox.Focus()
                 End If
             Else
-                writetoFile("checkIP (myFunctions)", "valid data (" & TextboxItem.Text & ")", 0)
+                writetoFile("checkIP (myFunctions)", "valid data (" & TextboxItem.Text & ")", TraceLevel.Debug)
                 myReturn = True
             End If
             Return myReturn
         Catch ex As Exception
-            writetoFile("checkIP (myFunctions)", ex.Message, 2)
+            writetoFile("checkIP (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("checkIP" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             TextboxItem.Textbox.BackColor = Color.Red
             TextboxItem.Textbox.Focus()
@@ -1250,7 +1250,7 @@ Module myFunctions
     Function EditConfig(ByVal sender As String, Optional ByVal SubNode As String = "GUILangua", Optional ByRef showMessages As Boolean = True) As Boolean
         Dim ds As New DataSet
         Try
-            writetoFile("EditConfig (myFunction)", "EditConfig", 0)
+            writetoFile("EditConfig (myFunction)", "EditConfig", TraceLevel.Debug)
             doc.Load(getApplicationPath() & "\Config.xml")
             xn = doc.SelectSingleNode("configuration/" & SubNode)
             If Not xn Is Nothing Then
@@ -1266,12 +1266,12 @@ Module myFunctions
                 End If
                 Return True
             Else
-                writetoFile("EditConfig (myFunction)", pubMsg_Lang_XMLReadError, 2)
+                writetoFile("EditConfig (myFunction)", pubMsg_Lang_XMLReadError, TraceLevel.Exception)
                 SenseMessageBox.Show(pubMsg_Lang_XMLReadError, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
                 Return False
             End If
         Catch ex As Exception
-            writetoFile("EditConfig (myFunctions)", ex.Message, 2)
+            writetoFile("EditConfig (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("EditConfig" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally
@@ -1293,7 +1293,7 @@ Module myFunctions
 
             If pubRegKey Is Nothing Then
                 SenseMessageBox.Show(pubMsg_Lang_no_Wlan, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
-                writetoFile("getAdapterinfo", pubMsg_Lang_no_Wlan & "(Software\Drivers\WLAN)", 2)
+                writetoFile("getAdapterinfo", pubMsg_Lang_no_Wlan & "(Software\Drivers\WLAN)", TraceLevel.Exception)
                 Return False
             End If
 
@@ -1303,7 +1303,7 @@ Module myFunctions
 
             If pubAdapterName Is Nothing Then
                 SenseMessageBox.Show(pubMsg_Lang_no_Wlan, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
-                writetoFile("getAdapterinfo", pubMsg_Lang_no_Wlan & "(Software\Drivers\WLAN)", 2)
+                writetoFile("getAdapterinfo", pubMsg_Lang_no_Wlan & "(Software\Drivers\WLAN)", TraceLevel.Exception)
                 Return False
             End If
 
@@ -1311,7 +1311,7 @@ Module myFunctions
 
             Return True
         Catch ex As Exception
-            writetoFile("getAdapterInfo (myFunctions)", ex.Message, 2)
+            writetoFile("getAdapterInfo (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getAdapterInfo" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally
@@ -1330,7 +1330,7 @@ Module myFunctions
         'Check if regkey for Wlan Profiles is available
         'if not create regkey
         Try
-            writetoFile("checkRegistry", "call checkRegistry", 0)
+            writetoFile("checkRegistry", "call checkRegistry", TraceLevel.Debug)
             pubRegKey = Registry.CurrentUser.OpenSubKey("Software\Teltatec\Wlan Profiles\Profile", True)
             If pubRegKey Is Nothing Then
                 pubRegKey = Registry.CurrentUser.OpenSubKey("", True)
@@ -1348,7 +1348,7 @@ Module myFunctions
             Return True
 
         Catch ex As Exception
-            writetoFile("checkRegistry (myFunctions)", ex.Message, 2)
+            writetoFile("checkRegistry (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("checkRegistry" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally
@@ -1372,22 +1372,22 @@ Module myFunctions
 
             If pubRegKey Is Nothing Then
                 SenseMessageBox.Show(pubMsg_Lang_No_Status_Regkey, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
-                writetoFile("getWiFiStatus", pubMsg_Lang_No_Status_Regkey, 2)
+                writetoFile("getWiFiStatus", pubMsg_Lang_No_Status_Regkey, TraceLevel.Exception)
                 Return False
             End If
 
             If pubRegKey.GetValue("WiFi") <= "5" Then
                 frmMain.mnuActiveStatus.Checked = False
-                writetoFile("getWiFiStatus (myFunctions)", "WiFi disabled", 0)
+                writetoFile("getWiFiStatus (myFunctions)", "WiFi disabled", TraceLevel.Debug)
                 Return False
             Else
                 frmMain.mnuActiveStatus.Checked = True
-                writetoFile("getWiFiStatus (myFunctions)", "Wifi enable", 0)
+                writetoFile("getWiFiStatus (myFunctions)", "Wifi enable", TraceLevel.Debug)
                 Return True
             End If
 
         Catch ex As Exception
-            writetoFile("getWiFIStatus (myFunctions)", ex.Message, 2)
+            writetoFile("getWiFIStatus (myFunctions)", ex.Message, TraceLevel.Exception)
             SenseMessageBox.Show("getWiFIStatus" & vbCrLf & ex.Message, pubMsg_Lang_Error, SenseMessageBoxButtons.OK)
             Return False
         Finally

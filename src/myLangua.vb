@@ -18,7 +18,7 @@ Module myLangua
         ' Runs only once. Running it again after getLabelLangua would turn the texts back into tag
         ' names, and they would stay that way until getLabelLangua loads the file again.
         If pubInitNew = False Then Exit Sub
-        writetoFile("initVars", "initialize vars", 0)
+        writetoFile("initVars", "initialize vars", TraceLevel.Debug)
 
         pubInitNew = False
 
@@ -136,7 +136,7 @@ Module myLangua
             If pubReadLangua = False Then Exit Sub
             pubReadLangua = False
 
-            writetoFile("getLabelLangua (myLangua)", "call getLabelLangua (GUILangua:" + GUILangua, 0)
+            writetoFile("getLabelLangua (myLangua)", "call getLabelLangua (GUILangua:" + GUILangua, TraceLevel.Debug)
 
             ' With no resolver, DTDs and external entities named in the file are not fetched while
             ' it is loaded.
@@ -258,7 +258,7 @@ Module myLangua
             ' gets the exception text in Errmsg.
             Errflg = True
             Errmsg = ex.Message
-            writetoFile("getLabelLangua (myLangua)", ex.Message, 1)
+            writetoFile("getLabelLangua (myLangua)", ex.Message, TraceLevel.Warning)
             StedySoft.SenseSDK.DrawingCE.SenseAPIs.SenseMessageBox.Show(ex.Message, pubMsg_Lang_Excp, StedySoft.SenseSDK.SenseMessageBoxButtons.OK)
         Finally
         End Try
