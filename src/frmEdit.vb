@@ -331,7 +331,7 @@ Public Class frmEdit
             cb.PrimaryText = pubMsg_Lang_DHCP
             cb.Status = ItemStatus.Unchecked
             ' The row is 37 + 4 = 41 high on VGA screens and 19 + 2 = 21 otherwise.
-            cb.Height = CInt(IIf(ScreenIsVGA, CType(37, SenseControls), CType(19, SenseControls)) + IIf(ScreenIsVGA, 4, 2))
+            cb.Height = IIf(ScreenIsVGA, 37, 19) + IIf(ScreenIsVGA, 4, 2)
             ' The status is set before the handler is attached, so loading does not run
             ' OnCheckboxTextStatusChanged. The loop above already locked the fields.
             If pubName.Length > 0 AndAlso pubRegKey.GetValue("EnableDHCP") = "1" Then
@@ -355,7 +355,7 @@ Public Class frmEdit
                 cb1.Enabled = False
                 cb1.Status = ItemStatus.Unchecked
             End If
-            cb1.Height = CInt(IIf(ScreenIsVGA, CType(37, SenseControls), CType(19, SenseControls)) + IIf(ScreenIsVGA, 4, 2))
+            cb1.Height = IIf(ScreenIsVGA, 37, 19) + IIf(ScreenIsVGA, 4, 2)
             senseListCtrl.AddItem(cb1)
 
             _itmCounter += 1

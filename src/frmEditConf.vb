@@ -69,7 +69,7 @@ Public Class frmEditConf
                     .Textbox.ReadOnly = True
                     .Text = pubTempPath
                 End With
-                mylogcombo = New SensePanelComboItem(Convert.ToString("LanguaItem" & i.ToString("0#")))
+                mylogcombo = New SensePanelComboItem("LanguaItem" & i.ToString("0#"))
                 ' Each row of the first table needs LangValue and LangName columns. An empty table
                 ' leaves the combo empty.
                 For iCount = 0 To pubAvailLangua.Tables(0).Rows.Count - 1
@@ -90,7 +90,7 @@ Public Class frmEditConf
                     .SecondaryText = pubMsg_Lang_SecondaryLogText
                 End With
 
-                mylogbutton = New SensePanelButtonItem(Convert.ToString("ButtonItem" & i.ToString("0#")))
+                mylogbutton = New SensePanelButtonItem("ButtonItem" & i.ToString("0#"))
                 With mylogbutton
                     .Text = pubbtn_Save
                 End With
@@ -128,7 +128,7 @@ Public Class frmEditConf
             mylabel2 = CType(Sender, TextBox)
             ' The handler is detached while the picker is open, so focus returning to the textbox
             ' does not open it again. It is reattached afterwards.
-            RemoveHandler CType(Sender, TextBox).GotFocus, AddressOf getFolder
+            RemoveHandler mylabel2.GotFocus, AddressOf getFolder
             mylabel2.Text = openfile(mylabel2.Text)
             AddHandler mylabel2.GotFocus, AddressOf getFolder
             ' to force form layout

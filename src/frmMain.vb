@@ -159,16 +159,16 @@ Public Class frmMain
                         ' Collects the names of active profiles, each followed by "||", for
                         ' example "Home||Office||". The second loop skips any profile whose name
                         ' is a whole entry of this string, so no profile appears in both groups.
-                        _tmpAktiveProfil = CStr(IIf(_tmpAktiveProfil Is Nothing OrElse _tmpAktiveProfil.Length = 0, regSubKey.GetValue("Name") & "||", _tmpAktiveProfil & regSubKey.GetValue("Name") & "||"))
+                        _tmpAktiveProfil = IIf(_tmpAktiveProfil Is Nothing OrElse _tmpAktiveProfil.Length = 0, regSubKey.GetValue("Name") & "||", _tmpAktiveProfil & regSubKey.GetValue("Name") & "||")
                         itemMore.ButtonAnimation = _buttonAnimation
                         itemMore.ProcessEntireButton = _processEntireButton
                         itemMore.PrimaryText = CStr(regSubKey.GetValue("Name"))
                         itemMore.SecondaryText = myVars.pubMsg_Lang_active
-                        img = _getIImageFromResource(CType(IIf(_isVGA, "vga_wifi-on", "qvga_wifi-on"), String))
+                        img = _getIImageFromResource(IIf(_isVGA, "vga_wifi-on", "qvga_wifi-on"))
                         itemMore.IThumbnail = img
                         AddHandler itemMore.OnClick, AddressOf OnClickGeneric
                         senseListCtrl.AddItem(itemMore)
-                        myFunctions.writetoFile(Me.Name, CStr("activ profil (" & regSubKey.GetValue("Name") & ")"), myVars.TraceLevel.Debug)
+                        myFunctions.writetoFile(Me.Name, "activ profil (" & regSubKey.GetValue("Name") & ")", myVars.TraceLevel.Debug)
                     End If
                 End If
             Next
@@ -196,11 +196,11 @@ Public Class frmMain
                             itemMore.ProcessEntireButton = _processEntireButton
                             itemMore.PrimaryText = CStr(regSubKey.GetValue("Name"))
                             itemMore.SecondaryText = myVars.pubMsg_Lang_inactive
-                            img = _getIImageFromResource(CType(IIf(_isVGA, "vga_wifi-off", "qvga_wifi-off"), String))
+                            img = _getIImageFromResource(IIf(_isVGA, "vga_wifi-off", "qvga_wifi-off"))
                             itemMore.IThumbnail = img
                             AddHandler itemMore.OnClick, AddressOf OnClickGeneric
                             senseListCtrl.AddItem(itemMore)
-                            myFunctions.writetoFile(Me.Name, CStr("inactiv profil (" & regSubKey.GetValue("Name") & ")"), myVars.TraceLevel.Debug)
+                            myFunctions.writetoFile(Me.Name, "inactiv profil (" & regSubKey.GetValue("Name") & ")", myVars.TraceLevel.Debug)
                         End If
                     End If
                 End If
@@ -408,7 +408,7 @@ Public Class frmMain
                 item3.PrimaryText = myVars.pubMsg_Lang_DHCP
                 item3.Status = ItemStatus.Inactive
                 ' 41 pixels high on VGA screens (37 + 4), and 21 otherwise (19 + 2).
-                item3.Height = CInt(IIf(Resolution.ScreenIsVGA, 37, 19) + IIf(Resolution.ScreenIsVGA, 4, 2))
+                item3.Height = IIf(Resolution.ScreenIsVGA, 37, 19) + IIf(Resolution.ScreenIsVGA, 4, 2)
                 If myVars.pubName.Length > 0 AndAlso myVars.pubRegKey.GetValue("EnableDHCP") = "1" Then item3.Status = ItemStatus.Active
                 AddHandler item3.OnStatusChanged, AddressOf OnCheckboxStatusChanged
                 item.Children.Add(item3)
@@ -425,7 +425,7 @@ Public Class frmMain
                     item2.Enabled = False
                     item2.Status = ItemStatus.Inactive
                 End If
-                item2.Height = CInt(IIf(Resolution.ScreenIsVGA, 37, 19) + IIf(Resolution.ScreenIsVGA, 4, 2))
+                item2.Height = IIf(Resolution.ScreenIsVGA, 37, 19) + IIf(Resolution.ScreenIsVGA, 4, 2)
                 item.Children.Add(item2)
                 Dim item4 As New SensePanelButtonItem("ButtonItem")
                 item4.Text = myVars.pubbtn_Save
@@ -453,14 +453,14 @@ Public Class frmMain
             ' Menu item 0 is cmActive, following the designer order. It is disabled when the
             ' item's secondary text equals the translated "active" label, so the active profile
             ' cannot be activated again.
-            cmMain.MenuItems(0).Enabled = CBool(IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True))
+            cmMain.MenuItems(0).Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
             ' miDetails_Click reads pubName to know which profile to activate or delete.
             myVars.pubName = senseItem.PrimaryText
             ' Opens the context menu one third of the way across the item, at its top edge.
             cmMain.Show(Me.senseListCtrl, New Point(CInt(senseItem.ClientRectangle.Width / 3), senseItem.ClientRectangle.Y))
         ElseIf TypeOf Sender Is SensePanelMoreItem Then
             Dim senseItem As SensePanelMoreItem = DirectCast(Sender, SensePanelMoreItem)
-            cmMain.MenuItems(0).Enabled = CBool(IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True))
+            cmMain.MenuItems(0).Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
             myVars.pubName = senseItem.PrimaryText
             cmMain.Show(Me.senseListCtrl, New Point(CInt(senseItem.ClientRectangle.Width / 3), senseItem.ClientRectangle.Y))
         End If
@@ -678,8 +678,8 @@ Public Class frmMain
 
             ' i is 1 only when writetoProfil succeeds, no error flag is set and at least one entry
             ' was counted. It fills the first placeholder; the second is always "1".
-            i = CInt(IIf(myFunctions.writetoProfil() AndAlso Not myVars.pubDefErrFlg AndAlso myVars.pubxmlCounter > 0, 1, 0))
-            myVars.pubMsg_Lang_from_Import = CType(IIf(i <> 0, String.Format(myVars.pubMsg_Lang_from_Import, "1", "1"), String.Format(myVars.pubMsg_Lang_from_Import, "0", "1")), String)
+            i = IIf(myFunctions.writetoProfil() AndAlso Not myVars.pubDefErrFlg AndAlso myVars.pubxmlCounter > 0, 1, 0)
+            myVars.pubMsg_Lang_from_Import = IIf(i <> 0, String.Format(myVars.pubMsg_Lang_from_Import, "1", "1"), String.Format(myVars.pubMsg_Lang_from_Import, "0", "1"))
             SenseMessageBox.Show(myVars.pubMsg_Lang_from_Import, myVars.pubMsg_Lang_Import_Info, SenseMessageBoxButtons.OK)
 
             senseListCtrl.Clear()
@@ -719,16 +719,16 @@ Public Class frmMain
                 _tmpDNS1 = txtDNS1.Text
                 _tmpDNS2 = txtDNS2.Text
             End If
-            txtIP.Text = CStr(IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpIP))
-            txtSubnet.Text = CStr(IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpSubnet))
-            txtGateway.Text = CStr(IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpGateway))
-            txtDNS1.Text = CStr(IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpDNS1))
-            txtDNS2.Text = CStr(IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpDNS2))
-            txtIP.Enabled = CBool(IIf(i.Equals(ItemStatus.Active), False, True))
-            txtSubnet.Enabled = CBool(IIf(i.Equals(ItemStatus.Active), False, True))
-            txtGateway.Enabled = CBool(IIf(i.Equals(ItemStatus.Active), False, True))
-            txtDNS1.Enabled = CBool(IIf(i.Equals(ItemStatus.Active), False, True))
-            txtDNS2.Enabled = CBool(IIf(i.Equals(ItemStatus.Active), False, True))
+            txtIP.Text = IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpIP)
+            txtSubnet.Text = IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpSubnet)
+            txtGateway.Text = IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpGateway)
+            txtDNS1.Text = IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpDNS1)
+            txtDNS2.Text = IIf(i.Equals(ItemStatus.Active), "DHCP", _tmpDNS2)
+            txtIP.Enabled = IIf(i.Equals(ItemStatus.Active), False, True)
+            txtSubnet.Enabled = IIf(i.Equals(ItemStatus.Active), False, True)
+            txtGateway.Enabled = IIf(i.Equals(ItemStatus.Active), False, True)
+            txtDNS1.Enabled = IIf(i.Equals(ItemStatus.Active), False, True)
+            txtDNS2.Enabled = IIf(i.Equals(ItemStatus.Active), False, True)
 
         Catch ex As Exception
             myFunctions.writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", ex.Message, myVars.TraceLevel.Exception)
@@ -764,7 +764,7 @@ Public Class frmMain
             End If
 
             ' changes of profilename?
-            myVars.pubChangeName = CBool(IIf(Not myVars.pubName = txtName.Text, True, False))
+            myVars.pubChangeName = IIf(Not myVars.pubName = txtName.Text, True, False)
 
             ' The duplicate-name check runs for new profiles and for renamed ones. An unchanged
             ' name in edit mode skips it, otherwise the profile would find itself.
@@ -791,14 +791,14 @@ Public Class frmMain
             End If
 
             ' write reg
-            myVars.writeReg.EnableDHCP = CStr(IIf(cbDHCP.Status = ItemStatus.Active, "1", "0"))
+            myVars.writeReg.EnableDHCP = IIf(cbDHCP.Status = ItemStatus.Active, "1", "0")
             myVars.writeReg.myProfilName = txtName.Text
             myVars.writeReg.myProfilIndex = myVars.pubIndex
             myVars.writeReg.myAdapter = myVars.pubAdapterName
             myVars.writeReg.myIP = txtIP.Text
             myVars.writeReg.mySubnet = txtSubnet.Text
             myVars.writeReg.myGateway = txtGateway.Text
-            myVars.writeReg.EnableWlan = CStr(IIf(cbAktiv.Status = ItemStatus.Active, "1", "0"))
+            myVars.writeReg.EnableWlan = IIf(cbAktiv.Status = ItemStatus.Active, "1", "0")
             myVars.writeReg.myDNS1 = txtDNS1.Text
             myVars.writeReg.myDNS2 = txtDNS2.Text
             ' A saved profile is always stored as not active.

@@ -27,13 +27,6 @@ Namespace StedySoft.SenseSDK
         YesNo = 1
     End Enum
 
-    ''' <summary>
-    ''' Only used as a number (a height in pixels); an Enum needs one member.
-    ''' </summary>
-    Public Enum SenseControls
-        None = 0
-    End Enum
-
     Public Class SIP
 
         ''' <summary>
