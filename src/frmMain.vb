@@ -450,17 +450,16 @@ Public Class frmMain
         If TypeOf Sender Is SensePanelItem Then
             Dim senseItem As SensePanelItem = DirectCast(Sender, SensePanelItem)
 
-            ' Menu item 0 is cmActive, following the designer order. It is disabled when the
-            ' item's secondary text equals the translated "active" label, so the active profile
-            ' cannot be activated again.
-            cmMain.MenuItems(0).Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
+            ' cmActive is disabled when the item's secondary text equals the translated "active"
+            ' label, so the active profile cannot be activated again.
+            cmActive.Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
             ' miDetails_Click reads pubName to know which profile to activate or delete.
             myVars.pubName = senseItem.PrimaryText
             ' Opens the context menu one third of the way across the item, at its top edge.
             cmMain.Show(Me.senseListCtrl, New Point(CInt(senseItem.ClientRectangle.Width / 3), senseItem.ClientRectangle.Y))
         ElseIf TypeOf Sender Is SensePanelMoreItem Then
             Dim senseItem As SensePanelMoreItem = DirectCast(Sender, SensePanelMoreItem)
-            cmMain.MenuItems(0).Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
+            cmActive.Enabled = IIf(senseItem.SecondaryText = myVars.pubMsg_Lang_active, False, True)
             myVars.pubName = senseItem.PrimaryText
             cmMain.Show(Me.senseListCtrl, New Point(CInt(senseItem.ClientRectangle.Width / 3), senseItem.ClientRectangle.Y))
         End If
