@@ -49,31 +49,31 @@ Public Class frmEdit
         Try
             writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", "call function", TraceLevel.Debug)
             Dim sCheckStatus As ItemStatus = CType(Sender, SensePanelCheckboxItem).Status
-            Dim cmbIP As SensePanelTextboxItem = CType(senseListCtrl.Item("txtIP"), SensePanelTextboxItem)
-            Dim cmbSubnet As SensePanelTextboxItem = CType(senseListCtrl.Item("txtSubnet"), SensePanelTextboxItem)
-            Dim cmbGateway As SensePanelTextboxItem = CType(senseListCtrl.Item("txtGateway"), SensePanelTextboxItem)
-            Dim cmbDNS1 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS1"), SensePanelTextboxItem)
-            Dim cmbDNS2 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS2"), SensePanelTextboxItem)
+            Dim txtIP As SensePanelTextboxItem = CType(senseListCtrl.Item("txtIP"), SensePanelTextboxItem)
+            Dim txtSubnet As SensePanelTextboxItem = CType(senseListCtrl.Item("txtSubnet"), SensePanelTextboxItem)
+            Dim txtGateway As SensePanelTextboxItem = CType(senseListCtrl.Item("txtGateway"), SensePanelTextboxItem)
+            Dim txtDNS1 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS1"), SensePanelTextboxItem)
+            Dim txtDNS2 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS2"), SensePanelTextboxItem)
 
             If sCheckStatus.Equals(ItemStatus.Checked) Then
-                _tmpIP = cmbIP.Text
-                _tmpSubnet = cmbSubnet.Text
-                _tmpGateway = cmbGateway.Text
-                _tmpDNS1 = cmbDNS1.Text
-                _tmpDNS2 = cmbDNS2.Text
+                _tmpIP = txtIP.Text
+                _tmpSubnet = txtSubnet.Text
+                _tmpGateway = txtGateway.Text
+                _tmpDNS1 = txtDNS1.Text
+                _tmpDNS2 = txtDNS2.Text
             End If
 
-            cmbIP.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpIP)
-            cmbSubnet.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpSubnet)
-            cmbGateway.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpGateway)
-            cmbDNS1.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpDNS1)
-            cmbDNS2.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpDNS2)
+            txtIP.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpIP)
+            txtSubnet.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpSubnet)
+            txtGateway.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpGateway)
+            txtDNS1.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpDNS1)
+            txtDNS2.Text = IIf(sCheckStatus.Equals(ItemStatus.Checked), "DHCP", _tmpDNS2)
 
-            cmbIP.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
-            cmbSubnet.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
-            cmbGateway.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
-            cmbDNS1.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
-            cmbDNS2.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
+            txtIP.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
+            txtSubnet.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
+            txtGateway.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
+            txtDNS1.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
+            txtDNS2.Enabled = IIf(sCheckStatus.Equals(ItemStatus.Checked), False, True)
         Catch ex As Exception
             writetoFile("OnCheckboxTextStatusChanged (" & Me.Name & ")", ex.Message, TraceLevel.Warning)
             SenseAPIs.SenseMessageBox.Show(ex.Message, pubMsg_Lang_Error)
@@ -86,70 +86,70 @@ Public Class frmEdit
     ''' </summary>
     Private Sub OnButtonClick(ByVal Sender As Object)
         Try
-            Dim cmbName As SensePanelTextboxItem = CType(senseListCtrl.Item("txtName"), SensePanelTextboxItem)
-            Dim cmbIP As SensePanelTextboxItem = CType(senseListCtrl.Item("txtIP"), SensePanelTextboxItem)
-            Dim cmbSubnet As SensePanelTextboxItem = CType(senseListCtrl.Item("txtSubnet"), SensePanelTextboxItem)
-            Dim cmbGateway As SensePanelTextboxItem = CType(senseListCtrl.Item("txtGateway"), SensePanelTextboxItem)
-            Dim cmbDNS1 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS1"), SensePanelTextboxItem)
-            Dim cmbDNS2 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS2"), SensePanelTextboxItem)
+            Dim txtName As SensePanelTextboxItem = CType(senseListCtrl.Item("txtName"), SensePanelTextboxItem)
+            Dim txtIP As SensePanelTextboxItem = CType(senseListCtrl.Item("txtIP"), SensePanelTextboxItem)
+            Dim txtSubnet As SensePanelTextboxItem = CType(senseListCtrl.Item("txtSubnet"), SensePanelTextboxItem)
+            Dim txtGateway As SensePanelTextboxItem = CType(senseListCtrl.Item("txtGateway"), SensePanelTextboxItem)
+            Dim txtDNS1 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS1"), SensePanelTextboxItem)
+            Dim txtDNS2 As SensePanelTextboxItem = CType(senseListCtrl.Item("txtDNS2"), SensePanelTextboxItem)
             Dim ctlcbDHCP As SensePanelCheckboxItem = CType(senseListCtrl.Item("cbDHCP"), SensePanelCheckboxItem)
             Dim ctlcbAktiv As SensePanelCheckboxItem = CType(senseListCtrl.Item("cbAktiv"), SensePanelCheckboxItem)
 
             ' The message names the field by rewriting the control name: "txtName" becomes "
             ' (Name" and then gets a closing ")".
-            If cmbName.Text.Length < 1 Then
+            If txtName.Text.Length < 1 Then
                 writetoFile("OnButtonClick (" & Me.Name & ")", "empty profilname", TraceLevel.Warning)
-                cmbName.Textbox.BackColor = Color.Red
-                cmbName.Textbox.Focus()
-                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & cmbName.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
+                txtName.Textbox.BackColor = Color.Red
+                txtName.Textbox.Focus()
+                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & txtName.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
                 Exit Sub
             End If
 
             ' The duplicate-name check is skipped only when an existing profile is updated under
             ' its unchanged name.
             If Not pubProfilUpdate OrElse (pubProfilUpdate And pubChangeName) Then
-                If ifProfilExist(cmbName.Text, False) Then
-                    writetoFile("OnButtonClick (" & Me.Name & ")", "profil " & cmbName.Text & " exist", TraceLevel.Warning)
+                If ifProfilExist(txtName.Text, False) Then
+                    writetoFile("OnButtonClick (" & Me.Name & ")", "profil " & txtName.Text & " exist", TraceLevel.Warning)
                     SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_Check_Profil_Exist, pubMsg_Lang_Error)
-                    cmbName.Textbox.BackColor = Color.Red
-                    cmbName.Textbox.Focus()
+                    txtName.Textbox.BackColor = Color.Red
+                    txtName.Textbox.Focus()
                     Exit Sub
                 End If
             End If
 
             ' The five fields still hold "DHCP" when DHCP is checked, and they are passed to
             ' checkIP as they are.
-            If Not checkIP(cmbIP) Then Exit Sub
-            If Not checkIP(cmbSubnet) Then Exit Sub
-            If Not checkIP(cmbGateway) Then Exit Sub
-            If Not checkIP(cmbDNS1) Then Exit Sub
+            If Not checkIP(txtIP) Then Exit Sub
+            If Not checkIP(txtSubnet) Then Exit Sub
+            If Not checkIP(txtGateway) Then Exit Sub
+            If Not checkIP(txtDNS1) Then Exit Sub
             ' DNS2 is checked only when both DNS fields have text. Otherwise it is saved as typed.
-            If cmbDNS1.Textbox.Text.Length > 0 AndAlso cmbDNS2.Textbox.Text.Length > 0 Then
-                If Not checkIP(cmbDNS2) Then Exit Sub
+            If txtDNS1.Textbox.Text.Length > 0 AndAlso txtDNS2.Textbox.Text.Length > 0 Then
+                If Not checkIP(txtDNS2) Then Exit Sub
             End If
 
             ' Flags are stored as the strings "1" and "0", which writeList compares against when
             ' it loads the profile.
             writeReg.EnableDHCP = IIf(ctlcbDHCP.Status = ItemStatus.Checked, "1", "0")
-            writeReg.myProfilName = cmbName.Text
+            writeReg.myProfilName = txtName.Text
             writeReg.myProfilIndex = pubIndex
             writeReg.myAdapter = pubAdapterName
-            writeReg.myIP = cmbIP.Text
-            writeReg.mySubnet = cmbSubnet.Text
-            writeReg.myGateway = cmbGateway.Text
+            writeReg.myIP = txtIP.Text
+            writeReg.mySubnet = txtSubnet.Text
+            writeReg.myGateway = txtGateway.Text
             writeReg.EnableWlan = IIf(ctlcbAktiv.Status = ItemStatus.Checked, "1", "0")
-            writeReg.myDNS1 = cmbDNS1.Text
-            writeReg.myDNS2 = cmbDNS2.Text
+            writeReg.myDNS1 = txtDNS1.Text
+            writeReg.myDNS2 = txtDNS2.Text
             ' Every save writes the profile as not active, whatever it was before.
             writeReg.isActive = "0"
 
-            writetoFile("OnButtonClick (" & Me.Name & ")", "update profil (" & cmbName.Text & ")", TraceLevel.Debug)
+            writetoFile("OnButtonClick (" & Me.Name & ")", "update profil (" & txtName.Text & ")", TraceLevel.Debug)
             writeReg.isUpdate = pubProfilUpdate
             writeReg.writeKey(False)
 
             ' The success message depends on pubDefErrFlg still being false after writeKey.
             If Not pubDefErrFlg Then
-                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_Profilcreated & " (" & cmbName.Text & ")", pubMsg_Lang_Info)
+                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_Profilcreated & " (" & txtName.Text & ")", pubMsg_Lang_Info)
             End If
 
             ' The main list is rebuilt before this form closes so the new or renamed profile shows
