@@ -22,10 +22,10 @@ Public Class frmEditConf
     Private Sub writeList()
         Dim iCount As Integer = 0
         Dim mylogbutton As SensePanelButtonItem
-        Dim mylogcombo As SensePanelComboItem
+        Dim mylanguacombo As SensePanelComboItem
         Dim mylogmoreitem As SensePanelMoreItem
-        Dim mylabel As SensePanelTextboxItem
-        Dim mylabel2 As SensePanelTextboxItem
+        Dim mybackupfile As SensePanelTextboxItem
+        Dim mytemppath As SensePanelTextboxItem
 
         Try
             pubFormname = Me.Name
@@ -47,8 +47,8 @@ Public Class frmEditConf
             writetoFile(Me.Name, "writeList", TraceLevel.Debug)
             ' The loop runs once with i = 1, giving item names "LanguaItem01" and "ButtonItem01".
             For i As Integer = 1 To 1
-                mylabel = New SensePanelTextboxItem
-                With mylabel
+                mybackupfile = New SensePanelTextboxItem
+                With mybackupfile
                     .LabelWidth = 25
                     .LayoutSytle = SenseTexboxLayoutStyle.Horizontal
                     .LabelText = pubMsg_Lang_BackupFile
@@ -57,8 +57,8 @@ Public Class frmEditConf
                     .ShowSeparator = True
                     .Text = pubBackupfile
                 End With
-                mylabel2 = New SensePanelTextboxItem
-                With mylabel2
+                mytemppath = New SensePanelTextboxItem
+                With mytemppath
                     .LabelWidth = 25
                     .LayoutSytle = SenseTexboxLayoutStyle.Horizontal
                     .LabelText = pubMsg_Lang_TempPath
@@ -69,13 +69,13 @@ Public Class frmEditConf
                     .Textbox.ReadOnly = True
                     .Text = pubTempPath
                 End With
-                mylogcombo = New SensePanelComboItem("LanguaItem" & i.ToString("0#"))
+                mylanguacombo = New SensePanelComboItem("LanguaItem" & i.ToString("0#"))
                 ' Each row of the first table needs LangValue and LangName columns. An empty table
                 ' leaves the combo empty.
                 For iCount = 0 To pubAvailLangua.Tables(0).Rows.Count - 1
-                    mylogcombo.Items.Add(New SensePanelComboItem.Item(CType(pubAvailLangua.Tables(0).Rows(iCount)("LangValue"), String), pubAvailLangua.Tables(0).Rows(iCount)("LangName")))
+                    mylanguacombo.Items.Add(New SensePanelComboItem.Item(CType(pubAvailLangua.Tables(0).Rows(iCount)("LangValue"), String), pubAvailLangua.Tables(0).Rows(iCount)("LangName")))
                 Next
-                With mylogcombo
+                With mylanguacombo
                     .LabelText = pubMi_Lang_Langua
                     .Name = "availLangua"
                     .SelectedValue = pubGUILangua
@@ -96,13 +96,13 @@ Public Class frmEditConf
                 End With
 
                 ' Add Handlers
-                AddHandler mylabel2.Textbox.GotFocus, AddressOf getFolder
+                AddHandler mytemppath.Textbox.GotFocus, AddressOf getFolder
                 AddHandler mylogbutton.OnClick, AddressOf OnButtonClick
 
                 ' Add Items to senselist
-                senseListCtrl.AddItem(mylabel)
-                senseListCtrl.AddItem(mylabel2)
-                senseListCtrl.AddItem(mylogcombo)
+                senseListCtrl.AddItem(mybackupfile)
+                senseListCtrl.AddItem(mytemppath)
+                senseListCtrl.AddItem(mylanguacombo)
                 senseListCtrl.AddItem(New SensePanelDividerItem("LogSettingItem" & _itmCounter.ToString("0#"), pubMsg_Lang_LogConfig))
                 senseListCtrl.AddItem(mylogmoreitem)
                 senseListCtrl.AddItem(mylogbutton)
@@ -122,15 +122,15 @@ Public Class frmEditConf
 
     Private Sub getFolder(ByVal Sender As Object, ByVal a As EventArgs)
 
-        Dim mylabel2 As TextBox
+        Dim mytemppath As TextBox
 
         Try
-            mylabel2 = CType(Sender, TextBox)
+            mytemppath = CType(Sender, TextBox)
             ' The handler is detached while the picker is open, so focus returning to the textbox
             ' does not open it again. It is reattached afterwards.
-            RemoveHandler mylabel2.GotFocus, AddressOf getFolder
-            mylabel2.Text = openfile(mylabel2.Text)
-            AddHandler mylabel2.GotFocus, AddressOf getFolder
+            RemoveHandler mytemppath.GotFocus, AddressOf getFolder
+            mytemppath.Text = openfile(mytemppath.Text)
+            AddHandler mytemppath.GotFocus, AddressOf getFolder
             ' to force form layout
             senseListCtrl.Focus()
 
@@ -146,61 +146,61 @@ Public Class frmEditConf
     End Sub
 
     Private Sub OnButtonClick(ByVal Sender As Object)
-        Dim mylogcombo As SensePanelComboItem
-        Dim mylabel2 As SensePanelTextboxItem
+        Dim mylanguacombo As SensePanelComboItem
+        Dim mybackupfile As SensePanelTextboxItem
         Dim mylogcombo2 As SensePanelComboItem
         Dim mylogmoreitem As SensePanelMoreItem
-        Dim mylabel3 As SensePanelTextboxItem
+        Dim mytemppath As SensePanelTextboxItem
         Dim mylogcombo4 As SensePanelComboItem
         Dim mylognumeric As SensePanelNumericItem
-        Dim mylabel As SensePanelTextboxItem
+        Dim mylogfilesize As SensePanelTextboxItem
 
         Try
             ' Items are looked up by their Name property, so these strings must match the names
             ' set in writeList.
-            mylabel2 = CType(senseListCtrl("txtBackupfile"), SensePanelTextboxItem)
-            mylabel3 = CType(senseListCtrl("txtTempPath"), SensePanelTextboxItem)
-            mylogcombo = CType(senseListCtrl("availLangua"), SensePanelComboItem)
+            mybackupfile = CType(senseListCtrl("txtBackupfile"), SensePanelTextboxItem)
+            mytemppath = CType(senseListCtrl("txtTempPath"), SensePanelTextboxItem)
+            mylanguacombo = CType(senseListCtrl("availLangua"), SensePanelComboItem)
             mylogcombo2 = CType(senseListCtrl("LogLevel"), SensePanelComboItem)
             mylogmoreitem = CType(senseListCtrl("MoreItem"), SensePanelMoreItem)
             ' populate variables
-            If mylabel2.Text.Length < 1 Then
-                mylabel2.Textbox.BackColor = System.Drawing.Color.Red
-                mylabel2.Textbox.Focus()
+            If mybackupfile.Text.Length < 1 Then
+                mybackupfile.Textbox.BackColor = System.Drawing.Color.Red
+                mybackupfile.Textbox.Focus()
                 ' "txtBackupfile" becomes " (Backupfile", and the closing ")" completes it as "
                 ' (Backupfile)".
-                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylabel2.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
-                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel2.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
+                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mybackupfile.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
+                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mybackupfile.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
                 Exit Sub
             Else
                 ' check if .xml is at and of file
-                If mylabel2.Text.Length < 4 OrElse mylabel2.Text.Substring(mylabel2.Text.Length - 4, 4) <> ".xml" Then
-                    mylabel2.Text = mylabel2.Text & ".xml"
+                If mybackupfile.Text.Length < 4 OrElse mybackupfile.Text.Substring(mybackupfile.Text.Length - 4, 4) <> ".xml" Then
+                    mybackupfile.Text = mybackupfile.Text & ".xml"
                 End If
             End If
-            If mylabel3.Text.Length < 1 Then
-                mylabel3.Textbox.BackColor = System.Drawing.Color.Red
-                mylabel3.Textbox.Focus()
-                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylabel3.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
-                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mylabel3.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
+            If mytemppath.Text.Length < 1 Then
+                mytemppath.Textbox.BackColor = System.Drawing.Color.Red
+                mytemppath.Textbox.Focus()
+                SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mytemppath.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
+                writetoFile(Me.Name, pubMsg_Lang_CheckInput & mytemppath.Name.Replace("txt", " (") & ")", TraceLevel.Warning)
                 Exit Sub
             Else
                 ' check if \ is at end of path
-                If mylabel3.Text.LastIndexOf("\") < mylabel3.Text.Length - 1 Then
-                    mylabel3.Text = mylabel3.Text & "\"
+                If mytemppath.Text.LastIndexOf("\") < mytemppath.Text.Length - 1 Then
+                    mytemppath.Text = mytemppath.Text & "\"
                 End If
             End If
             Try
                 ' Each failed EditConfig leaves the sub early. Later settings are not saved, and
                 ' the form stays open.
-                If EditConfig(mylabel2.Textbox.Text, "Backupfile", False) Then
-                    pubBackupfile = mylabel2.Textbox.Text
+                If EditConfig(mybackupfile.Textbox.Text, "Backupfile", False) Then
+                    pubBackupfile = mybackupfile.Textbox.Text
                 Else
                     Exit Sub
                 End If
 
-                If EditConfig(mylabel3.Textbox.Text, "TempPath", False) Then
-                    pubTempPath = mylabel3.Textbox.Text
+                If EditConfig(mytemppath.Textbox.Text, "TempPath", False) Then
+                    pubTempPath = mytemppath.Textbox.Text
                 Else
                     Exit Sub
                 End If
@@ -213,23 +213,23 @@ Public Class frmEditConf
                     ' Adding or reordering children there shifts these indexes.
                     mylogcombo4 = CType(mylogmoreitem.Children(1), SensePanelComboItem)
                     mylognumeric = CType(mylogmoreitem.Children(2), SensePanelNumericItem)
-                    mylabel = CType(mylogmoreitem.Children(3), SensePanelTextboxItem)
+                    mylogfilesize = CType(mylogmoreitem.Children(3), SensePanelTextboxItem)
                     EditConfig(mylogcombo4.SelectedValue, "LogLevel", False)
                     EditConfig(mylognumeric.Value, "MaxLogfiles", False)
                     ' Any size under 1000000 is shown as an input error and raised to 1000000
                     ' before saving. With MaxLength 7, the largest value that can be typed is
                     ' 9999999.
-                    If mylabel.Text < 1000000 Then
-                        SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylabel.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
-                        mylabel.Text = 1000000
+                    If mylogfilesize.Text < 1000000 Then
+                        SenseAPIs.SenseMessageBox.Show(pubMsg_Lang_CheckInput & mylogfilesize.Name.Replace("txt", " (") & ")", pubMsg_Lang_Error)
+                        mylogfilesize.Text = 1000000
                     End If
-                    EditConfig(mylabel.Text, "LogFileSize", False)
+                    EditConfig(mylogfilesize.Text, "LogFileSize", False)
                 End If
                 ' The language table is removed whether or not the language save below succeeds.
                 If pubAvailLangua.Tables("AvailableLangua") IsNot Nothing Then
                     pubAvailLangua.Tables.Remove("AvailableLangua")
                 End If
-                If EditConfig(mylogcombo.SelectedValue, "GUILangua", True) Then
+                If EditConfig(mylanguacombo.SelectedValue, "GUILangua", True) Then
                     pubInitNew = True
                     pubReadLangua = True
                 End If
@@ -282,8 +282,8 @@ Public Class frmEditConf
                     .Value = pubMaxLogfiles
                     .Maximum = 30
                 End With
-                Dim mylabel As SensePanelTextboxItem = New SensePanelTextboxItem("TextBoxItem01")
-                With mylabel
+                Dim mylogfilesize As SensePanelTextboxItem = New SensePanelTextboxItem("TextBoxItem01")
+                With mylogfilesize
                     .LabelWidth = 25
                     .LayoutSytle = SenseTexboxLayoutStyle.Horizontal
                     .LabelText = pubMsg_Lang_LogfileSize
@@ -297,7 +297,7 @@ Public Class frmEditConf
                 ' add elements
                 itm.Children.Add(mylogcombo1)
                 itm.Children.Add(mylognumeric)
-                itm.Children.Add(mylabel)
+                itm.Children.Add(mylogfilesize)
 
 
         End Select
